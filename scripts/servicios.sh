@@ -35,17 +35,7 @@ mariadbd --no-defaults --datadir="$run/mariadb" --socket="$run/mariadb.sock" --p
   --bind-address=127.0.0.1 --user=root --lower-case-table-names=1 --character-set-server=utf8mb4 \
   --collation-server=utf8mb4_general_ci --pid-file="$run/mariadb.pid" --log-error="$run/mariadb.log" &
 for i in $(seq 60); do mariadb --socket="$run/mariadb.sock" -uroot -e "select 1" >/dev/null 2>&1 && break; sleep 1; done
-mariadb --socket="$run/mariadb.sock" -uroot <<SQL
-DROP DATABASE IF EXISTS samm;
-CREATE DATABASE samm CHARACTER SET utf8mb4;
-CREATE USER IF NOT EXISTS 'samm'@'127.0.0.1' IDENTIFIED BY 'samm';
-CREATE USER IF NOT EXISTS 'samm'@'localhost' IDENTIFIED BY 'samm';
-GRANT ALL ON samm.* TO 'samm'@'127.0.0.1';
-GRANT ALL ON samm.* TO 'samm'@'localhost';
-SQL
-for f in schema demo; do
-  [ -f "$raiz/db/$f.sql" ] && mariadb --socket="$run/mariadb.sock" -uroot --default-character-set=utf8mb4 samm < "$raiz/db/$f.sql"
-done
+bash "$raiz/scripts/recargar_bd.sh"
 
 # ASP.NET en Mono, con el sustituto de vbnc primero en el PATH.
 mkdir -p "$raiz/src/plantillas/temp"
