@@ -8,10 +8,11 @@ Namespace samm_logica
     Partial Public Class Aplicacion
 
         ''' <summary>
-        ''' Caracteres válidos en las cajas de valores numéricos.
+        ''' Carácter que aceptan las cajas de valores numéricos además de los dígitos: el separador
+        ''' decimal de la cultura actual.
         ''' </summary>
         Public Shared Function f_str_validarCaracteres() As String
-            Throw New NotImplementedException()
+            Return Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
         End Function
 
     End Class
