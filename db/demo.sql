@@ -191,6 +191,13 @@ INSERT INTO doc_documento (id, eid, id_tipoDocumento, id_subtipoDocumento, id_es
 INSERT INTO [doc_documento.ot] (id, eid, id_tipoDocumento, id_subtipoDocumento, id_estadoTipoDocumento, id_prioridadDocumento, prefijo, documento_numero, fecha_fh, fechaCierre_ff, id_equipo, id_sucursal, id_sistema, id_tercero_cliente) VALUES
     (1, '1', 2, 3, 3, 2, 'OT', 1001, '2026-09-08 08:00', '2026-09-10', 1, 1, 0, 1);
 
+-- OT 2 (abierta) del compresor, para junio de 2027 (visita 9): el contrato no puede terminar antes.
+INSERT INTO doc_documento (id, eid, id_tipoDocumento, id_subtipoDocumento, id_estadoTipoDocumento, prefijo, documento_numero, fecha_fh) VALUES
+    (2, '1', 2, 3, 1, 'OT', 1002, '2027-06-14 08:00');
+
+INSERT INTO [doc_documento.ot] (id, eid, id_tipoDocumento, id_subtipoDocumento, id_estadoTipoDocumento, id_prioridadDocumento, prefijo, documento_numero, fecha_fh, id_equipo, id_sucursal, id_sistema, id_tercero_cliente) VALUES
+    (2, '1', 2, 3, 1, 2, 'OT', 1002, '2027-06-14 08:00', 4, 3, 0, 1);
+
 INSERT INTO [doc_documento_catalogo.tempario] (eid, id_documento, [id_catalogo.tempario]) VALUES
     ('1', 1, 3);
 
@@ -247,6 +254,10 @@ INSERT INTO cnt_visitaFija (id, eid, visitaFija, esPorTrabajo, fecha_ff, horomet
     (6, '1', 'Mantenimiento preventivo mensual', 0, '2027-01-11', 0, 2, 2, 1, 0),
     (7, '1', 'Mantenimiento preventivo trimestral', 0, '2026-12-21', 0, 3, 2, 2, 0),
     (8, '1', 'Revisión anual del compresor', 0, '2026-12-18', 0, 4, 0, 5, 0);
+
+-- Visita 9: la del compresor con la OT 2.
+INSERT INTO cnt_visitaFija (id, eid, visitaFija, esPorTrabajo, fecha_ff, horometro, id_contratoEquipo, id_contratoDetalleVisita, [id_catalogo.tempario], [id_documento.ot]) VALUES
+    (9, '1', 'Revisión del compresor con OT', 0, '2027-06-14', 0, 4, 0, 5, 2);
 
 INSERT INTO cnt_visitaFija_catalogo (eid, id_visitaFija, id_catalogo, cantidad, precio) VALUES
     ('1', 2, 1, 1, 45000),

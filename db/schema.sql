@@ -314,7 +314,10 @@ CREATE TABLE doc_documento (
     fecha_fh DATETIME NOT NULL DEFAULT '1900-01-01',
     fechaCierre_ff DATETIME NOT NULL DEFAULT '1900-01-01',
     subtotal DOUBLE NOT NULL DEFAULT 0,
-    total DOUBLE NOT NULL DEFAULT 0
+    total DOUBLE NOT NULL DEFAULT 0,
+    aprobado TINYINT(1) NOT NULL DEFAULT 0,
+    id_usuario_aprobacion INT NOT NULL DEFAULT 0,
+    fechaAprobacion_ff DATETIME NOT NULL DEFAULT '1900-01-01'
 );
 
 -- Orden de trabajo (OT): guarda sus propios datos de encabezado y el equipo.
@@ -368,9 +371,11 @@ CREATE TABLE ort_reporteTecnico (
     eid VARCHAR(20) NOT NULL DEFAULT '',
     numero VARCHAR(20) NOT NULL DEFAULT '',
     fecha_ff DATETIME NOT NULL DEFAULT '1900-01-01',
-    horometro DOUBLE NOT NULL DEFAULT 0
+    horometro DOUBLE NOT NULL DEFAULT 0,
+    observacion VARCHAR(1000) NOT NULL DEFAULT ''
 );
 
+-- Una fila por OT, articulo (id_catalogo) y tecnico (id_tercero) del reporte.
 CREATE TABLE ort_programacion (
     id INT AUTO_INCREMENT PRIMARY KEY,
     active TINYINT(1) NOT NULL DEFAULT 1,
@@ -379,7 +384,9 @@ CREATE TABLE ort_programacion (
     [id_documento.ot] INT NOT NULL DEFAULT 0,
     [id_catalogo.tempario] INT NOT NULL DEFAULT 0,
     id_equipo INT NOT NULL DEFAULT 0,
-    fecha_ff DATETIME NOT NULL DEFAULT '1900-01-01'
+    fecha_ff DATETIME NOT NULL DEFAULT '1900-01-01',
+    id_catalogo INT NOT NULL DEFAULT 0,
+    id_tercero INT NOT NULL DEFAULT 0
 );
 
 -- =====================================================================
@@ -804,6 +811,7 @@ LEFT JOIN [cat_catalogo.tempario] ct ON ct.id = t.[id_catalogo.tempario];
 
 -- Sin OT, doc_documento_ot_documento_numero vale 0 y el prefijo ''.
 -- gen_zona_id es la zona del equipo.
+-- Las visitas eliminadas (desactivadas) salen de la lista de visitas y de sus conteos.
 CREATE VIEW view_cnt_visitaFija AS
 SELECT t.*,
     IFNULL(ct.[catalogo.tempario], '') AS [cat_catalogo.tempario_catalogo.tempario],
@@ -819,7 +827,8 @@ LEFT JOIN [cat_catalogo.tempario] ct ON ct.id = t.[id_catalogo.tempario]
 LEFT JOIN [doc_documento.ot] ot ON ot.id = t.[id_documento.ot]
 LEFT JOIN cnt_contratoEquipo ce ON ce.id = t.id_contratoEquipo
 LEFT JOIN equ_equipo e ON e.id = ce.id_equipo
-LEFT JOIN gen_zona z ON z.id = e.id_zona;
+LEFT JOIN gen_zona z ON z.id = e.id_zona
+WHERE t.active = 1;
 
 CREATE VIEW view_cnt_visitaFija_catalogo AS
 SELECT t.*, IFNULL(c.catalogo, '') AS cat_catalogo_catalogo
@@ -840,21 +849,25 @@ FROM cnt_contrato_tipoServicio t
 LEFT JOIN gen_tipoServicio gs ON gs.id = t.id_tipoServicio
 LEFT JOIN cat_listaPrecio lp ON lp.id = t.id_listaPrecio;
 
+-- Las listas de tiempos de respuesta, pagos y repuestos del contrato no filtran active y su
+-- eliminación solo desactiva: sus vistas muestran solo las filas vigentes.
 CREATE VIEW view_cnt_tiempoRespuesta AS
 SELECT t.*,
     IFNULL(pd.prioridadDocumento, '') AS doc_prioridadDocumento_prioridadDocumento,
     IFNULL(ep.estrategiaPrioridad, '') AS doc_estrategiaPrioridad_estrategiaPrioridad
 FROM cnt_tiempoRespuesta t
 LEFT JOIN doc_prioridadDocumento pd ON pd.id = t.id_prioridadDocumento
-LEFT JOIN doc_estrategiaPrioridad ep ON ep.id = t.id_estrategiaPrioridad;
+LEFT JOIN doc_estrategiaPrioridad ep ON ep.id = t.id_estrategiaPrioridad
+WHERE t.active = 1;
 
 CREATE VIEW view_cnt_pagosContrato AS
-SELECT t.* FROM cnt_pagosContrato t;
+SELECT t.* FROM cnt_pagosContrato t WHERE t.active = 1;
 
 CREATE VIEW view_cnt_contrato_catalogo AS
 SELECT t.*, IFNULL(c.catalogo, '') AS cat_catalogo_catalogo
 FROM cnt_contrato_catalogo t
-LEFT JOIN cat_catalogo c ON c.id = t.id_catalogo;
+LEFT JOIN cat_catalogo c ON c.id = t.id_catalogo
+WHERE t.active = 1;
 
 -- =====================================================================
 -- Funciones

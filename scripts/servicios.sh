@@ -16,9 +16,10 @@ if [ -n "$faltan" ]; then
 fi
 
 dotnet build "$raiz/src/sammcomponentes.vbproj" -nologo -v q
+dotnet build "$raiz/stubs/ApiSamm/ApiSamm.vbproj" -nologo -v q
 
 s_detener() {
-  for f in nginx fastcgi mariadb; do
+  for f in nginx fastcgi mariadb apisamm; do
     [ -f "$run/$f.pid" ] && kill "$(cat "$run/$f.pid")" 2>/dev/null || true
     rm -f "$run/$f.pid"
   done
@@ -43,6 +44,10 @@ PATH="$raiz/stubs:$PATH" MONO_IOMAP=all fastcgi-mono-server4 /applications=/:"$r
   /socket=tcp:127.0.0.1:9000 > "$run/fastcgi.log" 2>&1 &
 echo $! > "$run/fastcgi.pid"
 
+# Sustituto de la API web de la aplicación, en la dirección urlApiSAMM del web.config.
+mono "$raiz/stubs/ApiSamm/bin/Debug/net48/ApiSamm.exe" "$raiz/src/web.config" > "$run/apisamm.log" 2>&1 &
+echo $! > "$run/apisamm.pid"
+
 cat > "$run/nginx.conf" <<CONF
 daemon off;
 pid $run/nginx.pid;
@@ -57,6 +62,7 @@ http {
   uwsgi_temp_path $run/tmp_uwsgi;
   scgi_temp_path $run/tmp_scgi;
   client_max_body_size 20m;
+  charset utf-8;
   server {
     listen 127.0.0.1:8080;
     location / {

@@ -48,7 +48,7 @@ Public Class PruebasDatos
     <Fact>
     Public Sub InsertarActualizarYDesactivarPersisten()
         Dim l_obj_pago As New cnt_pagosContrato(1)
-        l_obj_pago.a_int_id_contrato = 1
+        l_obj_pago.a_int_id_contrato = 99
         l_obj_pago.a_str_pagosContrato = "Pago de prueba"
         l_obj_pago.a_dbl_valor = 1234.5
         Assert.Equal("", l_obj_pago.f_strInsertar("", "1", Nothing))
@@ -57,7 +57,7 @@ Public Class PruebasDatos
         Assert.Equal("", l_obj_pago.f_strActualizar())
         Assert.Equal(99.0, New cnt_pagosContrato(l_obj_pago.a_int_id, 1).a_dbl_valor)
         Assert.Equal("", cnt_pagosContrato.f_strActivarXID(CStr(l_obj_pago.a_int_id), CStr(False), 1, Nothing))
-        Assert.False(New cnt_pagosContrato(l_obj_pago.a_int_id, 1).a_bol_active)
+        Assert.Equal(False, f_obj_valor("SELECT active FROM cnt_pagosContrato WHERE id = @p0", l_obj_pago.a_int_id))
     End Sub
 
     <Fact>

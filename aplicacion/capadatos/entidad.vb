@@ -9,7 +9,7 @@ Namespace capadatos.samm_datos
     ''' </summary>
     Public MustInherit Class entidad
 
-        Private Shared ReadOnly m_obj_columnas As New Collections.Concurrent.ConcurrentDictionary(Of String, String())
+        Private Shared ReadOnly m_obj_columnas As New Collections.Concurrent.ConcurrentDictionary(Of String, DataTable)
         Private ReadOnly m_str_tabla As String
 
         ''' <summary>
@@ -147,15 +147,18 @@ Namespace capadatos.samm_datos
         End Function
 
         ''' <summary>
-        ''' Columnas de la tabla (sin id ni eid) con el valor de su propiedad.
+        ''' Columnas de la tabla (sin id ni eid) con el valor de su propiedad; una fecha sin valor
+        ''' (1900-01-01) se escribe NULL en las columnas que lo admiten.
         ''' </summary>
         Private Function f_lst_campos() As List(Of KeyValuePair(Of String, Object))
-            Dim l_str_columnas As String() = m_obj_columnas.GetOrAdd(m_str_tabla, Function(t) (From c As DataColumn In tablas.f_dtt_ejecutarcomando("SELECT * FROM [" & t & "] WHERE 1 = 0").Columns Select c.ColumnName).ToArray())
+            Dim l_dtt_columnas As DataTable = m_obj_columnas.GetOrAdd(m_str_tabla, Function(t) tablas.f_dtt_ejecutarcomando("SELECT column_name AS columna, is_nullable = 'YES' AS nulo FROM information_schema.columns WHERE table_schema = DATABASE() AND table_name = @p0", t.ToLower()))
             Dim l_lst_campos As New List(Of KeyValuePair(Of String, Object))
             For Each l_obj_propiedad As PropertyInfo In f_lst_propiedades()
-                Dim l_str_columna As String = l_str_columnas.FirstOrDefault(Function(c) String.Equals(c.Replace(".", "_"), f_str_columna(l_obj_propiedad), StringComparison.OrdinalIgnoreCase))
-                If l_str_columna IsNot Nothing AndAlso Not {"id", "eid"}.Contains(l_str_columna.ToLower()) Then
-                    l_lst_campos.Add(New KeyValuePair(Of String, Object)(l_str_columna, l_obj_propiedad.GetValue(Me, Nothing)))
+                Dim l_dtr_columna As DataRow = l_dtt_columnas.Rows.Cast(Of DataRow).FirstOrDefault(Function(c) String.Equals(CStr(c("columna")).Replace(".", "_"), f_str_columna(l_obj_propiedad), StringComparison.OrdinalIgnoreCase))
+                If l_dtr_columna IsNot Nothing AndAlso Not {"id", "eid"}.Contains(CStr(l_dtr_columna("columna")).ToLower()) Then
+                    Dim l_obj_valor As Object = l_obj_propiedad.GetValue(Me, Nothing)
+                    If CBool(l_dtr_columna("nulo")) AndAlso Equals(l_obj_valor, #1/1/1900#) Then l_obj_valor = DBNull.Value
+                    l_lst_campos.Add(New KeyValuePair(Of String, Object)(CStr(l_dtr_columna("columna")), l_obj_valor))
                 End If
             Next
             Return l_lst_campos

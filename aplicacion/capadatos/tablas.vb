@@ -59,6 +59,12 @@ Namespace capadatos.samm_datos
             Using l_obj_conexion As MySqlConnection = f_obj_abrir(), l_obj_comando As MySqlCommand = f_obj_comando(l_obj_conexion, p_str_sql, p_obj_valores)
                 Using l_obj_lector As MySqlDataReader = l_obj_comando.ExecuteReader()
                     l_dtt_resultado.Load(l_obj_lector)
+                    ' Las restricciones de la base no pasan a la tabla: el código escribe en sus filas.
+                    For Each l_dtc_columna As DataColumn In l_dtt_resultado.Columns
+                        l_dtc_columna.AllowDBNull = True
+                        l_dtc_columna.ReadOnly = False
+                        l_dtc_columna.MaxLength = -1
+                    Next
                 End Using
             End Using
             Return l_dtt_resultado

@@ -7,6 +7,15 @@ Namespace controles
     ''' </summary>
     Public Class BotonImagen
         Inherits ImageButton
+
+        ''' <summary>
+        ''' Un botón deshabilitado se dibuja con el atributo disabled, para que el navegador no lo pulse.
+        ''' </summary>
+        Protected Overrides Sub AddAttributesToRender(ByVal writer As System.Web.UI.HtmlTextWriter)
+            MyBase.AddAttributesToRender(writer)
+            If Not IsEnabled Then writer.AddAttribute(System.Web.UI.HtmlTextWriterAttribute.Disabled, "disabled")
+        End Sub
+
     End Class
 
 End Namespace

@@ -43,7 +43,7 @@ Namespace samcore
         ''' Diario técnico del usuario y la empresa.
         ''' </summary>
         Public Shared Function f_obj_obtenerDiario(ByVal p_int_idUsuario As Integer, ByVal p_str_eid As String, ByVal p_str_licencia As String) As IDiarioTecnico
-            Throw New NotImplementedException()
+            Return New DiarioTecnico(p_str_eid)
         End Function
 
     End Class
@@ -69,7 +69,7 @@ Namespace samcore
         ''' Contrato de la versión dada.
         ''' </summary>
         Public Shared Function getContrato(ByVal p_str_version As String, ByVal p_str_2 As String, ByVal p_int_idUsuario As Integer) As IContrato
-            Throw New NotImplementedException()
+            Return New ProyeccionContrato()
         End Function
 
     End Class

@@ -1,7 +1,11 @@
+Imports System.Data
+Imports capadatos.samm_datos
+
 Namespace samm_catalogos
 
     ''' <summary>
-    ''' Equipos afiliados a un contrato bajo una estrategia de visitas (cnt_contratoDetalleVisita).
+    ''' Equipos afiliados a un contrato bajo una estrategia de visitas (cnt_contratoDetalleVisita):
+    ''' las filas activas de cnt_contratoEquipo que apuntan a la estrategia.
     ''' </summary>
     Public Class afiliacion
 
@@ -17,7 +21,8 @@ Namespace samm_catalogos
         ''' <summary>Tempario de la afiliación (0 si no tiene).</summary>
         Public ReadOnly Property a_int_idTempario As Integer
             Get
-                Throw New NotImplementedException()
+                Dim l_dtt_detalle As DataTable = tablas.f_dtt_ejecutarcomando("SELECT [id_catalogo.tempario] FROM cnt_contratoDetalleVisita WHERE id = @p0", m_int_id)
+                Return If(l_dtt_detalle.Rows.Count = 0, 0, CInt(l_dtt_detalle.Rows(0)(0)))
             End Get
         End Property
 
@@ -25,28 +30,29 @@ Namespace samm_catalogos
         ''' Número de equipos afiliados.
         ''' </summary>
         Public Function f_int_numequipos() As Integer
-            Throw New NotImplementedException()
+            Return f_strV_getEquipos().Length
         End Function
 
         ''' <summary>
         ''' Ids de los equipos afiliados.
         ''' </summary>
         Public Function f_strV_getEquipos() As String()
-            Throw New NotImplementedException()
+            Dim l_dtt_equipos As DataTable = tablas.f_dtt_ejecutarcomando("SELECT DISTINCT id_equipo FROM cnt_contratoEquipo WHERE active = 1 AND id_contratoDetalleVisita = @p0 ORDER BY id_equipo", m_int_id)
+            Return (From l_dri_fila As DataRow In l_dtt_equipos.Rows Select CStr(l_dri_fila("id_equipo"))).ToArray()
         End Function
 
         ''' <summary>
-        ''' Quita el equipo de la afiliación.
+        ''' Quita el equipo de la afiliación: sigue en el contrato, sin estrategia de visitas.
         ''' </summary>
         Public Sub s_quitarEquipo(ByVal p_int_idEquipo As Integer)
-            Throw New NotImplementedException()
+            tablas.f_lng_ejecutar("UPDATE cnt_contratoEquipo SET id_contratoDetalleVisita = 0 WHERE active = 1 AND id_contratoDetalleVisita = @p0 AND id_equipo = @p1", m_int_id, p_int_idEquipo)
         End Sub
 
         ''' <summary>
-        ''' Termina la afiliación.
+        ''' Termina la afiliación: su fecha_ff queda en el día en que se generaron las visitas.
         ''' </summary>
         Public Sub s_terminar()
-            Throw New NotImplementedException()
+            tablas.f_lng_ejecutar("UPDATE cnt_contratoDetalleVisita SET fecha_ff = @p1 WHERE id = @p0", m_int_id, Date.Today)
         End Sub
 
     End Class

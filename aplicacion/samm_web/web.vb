@@ -52,11 +52,11 @@ Namespace samm_web
         End Function
 
         ''' <summary>
-        ''' Dirección base del sitio, terminada en /.
+        ''' Dirección base del sitio, sin / al final (quien la usa agrega "/forms/...").
         ''' </summary>
         Public Function f_str_sitioWeb() As String
             Dim l_obj_solicitud As HttpRequest = HttpContext.Current.Request
-            Return l_obj_solicitud.Url.GetLeftPart(UriPartial.Authority) & VirtualPathUtility.AppendTrailingSlash(l_obj_solicitud.ApplicationPath)
+            Return l_obj_solicitud.Url.GetLeftPart(UriPartial.Authority) & l_obj_solicitud.ApplicationPath.TrimEnd("/"c)
         End Function
 
         ''' <summary>

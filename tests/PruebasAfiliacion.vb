@@ -1,0 +1,193 @@
+Imports Xunit
+Imports capadatos.samm_datos
+Imports samm_catalogos
+Imports samm_logica
+
+''' <summary>
+''' Afiliación de equipos (J15), sus temparios (J14), renovación (J12) y detalle de visita (J10).
+''' </summary>
+Public Class PruebasAfiliacion
+
+    Public Sub New()
+        Datos.s_preparar()
+    End Sub
+
+    ''' <summary>
+    ''' Contrato propio (CNT-AF) con una afiliación de equipos nuevos de los modelos dados (el 1 lleva
+    ''' horómetro), leídos en 100 h el 01/11/2026; devuelve {afiliación, contrato, contratoEquipo...}.
+    ''' </summary>
+    Private Shared Function f_int_nuevaAfiliacion(ByVal p_bol_porTrabajo As Boolean, ByVal ParamArray p_int_modelos As Integer()) As Integer()
+        Dim l_int_contrato As Integer = CInt(tablas.f_lng_ejecutar("INSERT INTO cnt_contrato (eid, numero, fechaInicio_ff, fechaFin_ff, id_tercero) VALUES ('1', 'CNT-AF', '2026-01-01', '2027-12-31', 1)"))
+        Dim l_lst_ids As New List(Of Integer) From {CInt(tablas.f_lng_ejecutar("INSERT INTO cnt_contratoDetalleVisita (eid, id_contrato, porTrabajo) VALUES ('1', @p0, @p1)", l_int_contrato, p_bol_porTrabajo)), l_int_contrato}
+        For Each l_int_modelo As Integer In p_int_modelos
+            Dim l_int_equipo As Integer = CInt(tablas.f_lng_ejecutar("INSERT INTO equ_equipo (eid, equipo, [id_catalogo.equipo], id_tercero, id_sucursal, horometroActual, ultimaLectura_fh, fechaPuestaMarcha_fh) VALUES ('1', @p0, @p1, 1, 1, 100, '2026-11-01', '2026-06-01')", "Equipo AF-" & l_int_modelo, l_int_modelo))
+            tablas.f_lng_ejecutar("INSERT INTO equ_trazabilidad (eid, fecha_ff, horometro, id_equipo) VALUES ('1', '2026-11-01', 100, @p0)", l_int_equipo)
+            l_lst_ids.Add(CInt(tablas.f_lng_ejecutar("INSERT INTO cnt_contratoEquipo (eid, id_contrato, id_equipo, id_contratoDetalleVisita, promedio) VALUES ('1', @p0, @p1, @p2, 8)", l_int_contrato, l_int_equipo, l_lst_ids(0))))
+        Next
+        Return l_lst_ids.ToArray()
+    End Function
+
+    ''' <summary>
+    ''' Visita del equipo del contrato con su afiliación (0: manual), tempario y fecha; devuelve su id.
+    ''' </summary>
+    Private Shared Function f_int_visita(ByVal p_int_idContratoEquipo As Integer, ByVal p_int_idDetalle As Integer, ByVal p_bol_porTrabajo As Boolean, ByVal p_int_idTempario As Integer, ByVal p_dat_fecha As Date) As Integer
+        Return CInt(tablas.f_lng_ejecutar("INSERT INTO cnt_visitaFija (eid, visitaFija, esPorTrabajo, fecha_ff, id_contratoEquipo, id_contratoDetalleVisita, [id_catalogo.tempario]) VALUES ('1', 'Visita AF', @p0, @p1, @p2, @p3, @p4)", p_bol_porTrabajo, p_dat_fecha, p_int_idContratoEquipo, p_int_idDetalle, p_int_idTempario))
+    End Function
+
+    ''' <summary>
+    ''' Formulario del contrato con el control dado abierto en su popup.
+    ''' </summary>
+    Private Shared Function f_frm_popup(ByVal p_int_idContrato As Integer, ByVal p_str_control As String, ByVal p_str_parametro As String) As Formulario
+        Return New Formulario("forms/cnt/cnt_contrato.aspx?id=" & p_int_idContrato & "&control=cnt/" & p_str_control & ".ascx&parametro=" & p_str_parametro)
+    End Function
+
+    <Theory>
+    <InlineData(1300, "horometroMenorAnterior")>
+    <InlineData(1500, "horometroMayorPosterior")>
+    <InlineData(1350, "")>
+    Public Sub LecturaEntreLaAnteriorYLaPosterior(ByVal p_dbl_horometro As Double, ByVal p_str_clave As String)
+        ' El montacargas marcó 1310 el 30/06/2026 y 1420 el 10/09/2026.
+        Assert.Equal(p_str_clave, Equipo.f_str_horometroValido(p_dbl_horometro, 1, #7/1/2026#))
+    End Sub
+
+    <Fact>
+    Public Sub QuitarEquipoYTerminarAfiliacion()
+        Dim l_int_id As Integer = f_int_nuevaAfiliacion(True, 1, 2)(0)
+        Dim l_afi As New afiliacion(l_int_id)
+        Assert.Equal(0, l_afi.a_int_idTempario)
+        Dim l_str_equipos As String() = l_afi.f_strV_getEquipos()
+        Assert.Equal(2, l_str_equipos.Length)
+
+        l_afi.s_quitarEquipo(CInt(l_str_equipos(0)))
+        Assert.Equal({l_str_equipos(1)}, l_afi.f_strV_getEquipos())
+        Assert.Equal(1, l_afi.f_int_numequipos())
+
+        l_afi.s_terminar()
+        Assert.Equal(Date.Today, CDate(Datos.f_obj_valor("SELECT fecha_ff FROM cnt_contratoDetalleVisita WHERE id = @p0", l_int_id)))
+    End Sub
+
+    <Fact>
+    Public Sub J15InformacionDeEquiposDeLaAfiliacion()
+        Dim l_int_ids As Integer() = f_int_nuevaAfiliacion(True, 1, 2)
+        Dim l_str_url As String = "forms/cnt/cnt_afiliacion.aspx?id=" & l_int_ids(0)
+        Dim l_frm As New Formulario(l_str_url)
+        Assert.Contains("Equipo AF-2", l_frm.a_str_html)
+
+        ' Lecturas: una menor que la anterior se rechaza; una válida queda en el equipo.
+        l_frm.s_fijar("ctl02$txt_horometro", "90")
+        l_frm.s_pulsar("bti_guardargrilla")
+        Assert.Contains("menor que una lectura anterior para el equipo: Equipo AF-1", l_frm.a_str_html)
+        l_frm.s_fijar("ctl02$txt_horometro", "250,5")
+        l_frm.s_fijar("ctl02$fec$txt_fecha", "01/12/2026")
+        l_frm.s_fijar("ctl02$txt_promedio", "5")
+        l_frm.s_pulsar("bti_guardargrilla")
+        Dim l_int_equipo As Integer = CInt(Datos.f_obj_valor("SELECT id_equipo FROM cnt_contratoEquipo WHERE id = @p0", l_int_ids(2)))
+        Assert.Equal(250.5, New equ_equipo(l_int_equipo, -1).a_dbl_horometroActual)
+        Assert.Equal(5, New equ_equipo(l_int_equipo, -1).a_dbl_promedioHoras)
+
+        ' Temparios (J14): sin el 5, quedan 2.
+        l_frm.s_postback("ctl02$lnk_temparios", "")
+        l_frm.s_fijar("ctl04$chb_proyectar", "")
+        l_frm.s_pulsar("ctl_componente$bti_aceptar")
+        Assert.Contains(">2</a>", l_frm.a_str_html)
+
+        ' Quitar el segundo equipo; generar y terminar.
+        l_frm.s_postback("grd_equipos", "Select$1")
+        l_frm.s_pulsar("bti_eliminar")
+        Assert.DoesNotContain("Equipo AF-2", l_frm.a_str_html)
+        Assert.Equal(0, CInt(Datos.f_obj_valor("SELECT id_contratoDetalleVisita FROM cnt_contratoEquipo WHERE id = @p0", l_int_ids(3))))
+        l_frm.s_pulsar("bti_generar")
+        Assert.Contains("Los datos se actualizaron correctamente.", l_frm.a_str_html)
+        Assert.Equal(Date.Today, CDate(Datos.f_obj_valor("SELECT fecha_ff FROM cnt_contratoDetalleVisita WHERE id = @p0", l_int_ids(0))))
+        Assert.True(CInt(Datos.f_obj_valor("SELECT COUNT(*) FROM cnt_visitaFija WHERE active = 1 AND id_contratoEquipo = @p0", l_int_ids(2))) > 0)
+
+        ' Atrás: al formulario del contrato.
+        l_frm = New Formulario(l_str_url)
+        l_frm.s_pulsar("bti_atras")
+        Assert.Contains("Contrato " & l_int_ids(1), l_frm.a_str_html)
+    End Sub
+
+    <Fact>
+    Public Sub J14TempariosDeUnEquipo()
+        ' Afiliación 1 de la demostración: el montacargas con su OT 1 del tempario 3.
+        Dim l_frm As New Formulario("forms/cnt/cnt_afiliacion.aspx?id=1")
+        l_frm.s_postback("ctl02$lnk_temparios", "")
+        Assert.Contains("Tempario: 3/3", l_frm.a_str_html)
+        Assert.Contains("Servicio de 1000 horas", l_frm.a_str_html)
+        Assert.Contains("OT - 1001 (1420 h)", l_frm.a_str_html)
+        Assert.Contains("10/09/2026", l_frm.a_str_html)
+        l_frm.s_fijar("ctl03$chb_proyectar", "")
+        l_frm.s_pulsar("ctl_componente$bti_aceptar")
+        Assert.Contains(">2</a>", l_frm.a_str_html)
+    End Sub
+
+    <Fact>
+    Public Sub J12RenovarContrato()
+        Dim l_int_ids As Integer() = f_int_nuevaAfiliacion(False, 2)
+        tablas.f_lng_ejecutar("UPDATE cnt_visitaFija SET [id_documento.ot] = 1 WHERE id = @p0", f_int_visita(l_int_ids(2), l_int_ids(0), False, 1, #6/1/2027#))
+        Dim l_frm As Formulario = f_frm_popup(l_int_ids(1), "pop_renovarContrato", CStr(l_int_ids(1)))
+        Assert.Equal("31/12/2027", l_frm.f_str_campo("fec_fecha$txt_fecha"))
+
+        ' Una fecha ya pasada; una anterior a la visita con OT del 01/06/2027; una posterior.
+        For Each l_str_caso As String() In {({"01/12/2026", "La fecha no es válida."}), ({"31/03/2027", "El contrato tiene órdenes de trabajo después de esa fecha."}), ({"31/07/2027", "Los datos se actualizaron correctamente."})}
+            l_frm.s_fijar("fec_fecha$txt_fecha", l_str_caso(0))
+            l_frm.s_pulsar("ctl_componente$bti_aceptar")
+            Assert.Contains(l_str_caso(1), l_frm.a_str_html)
+        Next
+        Assert.Equal(#7/31/2027#, New cnt_contrato(l_int_ids(1), -1).a_dat_fechaFin_ff)
+    End Sub
+
+    <Fact>
+    Public Sub J10DetalleDeVisita()
+        ' Afiliación por trabajo del montacargas (ce 2) y de un aire (ce 3).
+        Dim l_int_ids As Integer() = f_int_nuevaAfiliacion(True, 1, 2)
+        Dim l_int_porHoras As Integer = f_int_visita(l_int_ids(2), l_int_ids(0), True, 3, #2/1/2027#)
+        Dim l_int_visita As Integer = f_int_visita(l_int_ids(3), l_int_ids(0), False, 1, #3/1/2027#)
+        Dim l_int_otra As Integer = f_int_visita(l_int_ids(3), l_int_ids(0), False, 1, #4/1/2027#)
+        Dim l_int_manual As Integer = f_int_visita(l_int_ids(3), 0, False, 1, #5/1/2027#)
+
+        ' Información; texto y tempario de todas las visitas con el mismo tempario.
+        Dim l_frm As Formulario = f_frm_popup(l_int_ids(1), "pop_detalleVisita", CStr(l_int_visita))
+        Assert.Contains("Industrias Andinas S.A.S.", l_frm.a_str_html)
+        Assert.Contains("01/03/2027", l_frm.a_str_html)
+        l_frm.s_fijar("txt_visitafija", "Revisión general")
+        l_frm.s_fijar("ctl_componente$bus_tempario$ddl_valor", "2")
+        l_frm.s_fijar("chb_unicavisita", "")
+        l_frm.s_pulsar("bti_editarVisita")
+        Assert.Equal(2, New cnt_visitaFija(l_int_otra, -1).a_int_id_catalogo_tempario)
+
+        ' Repuestos: agregar, poner precio, quitar.
+        l_frm.s_fijar("ctl_componente$bus_catalogo$ddl_valor", "3")
+        l_frm.s_postback("ctl_componente$bus_catalogo$ddl_valor", "")
+        l_frm.s_fijar("grd_catalogo$ctl02$txt_precio", "70000")
+        l_frm.s_pulsar("ctl_componente$bti_aceptar")
+        Dim l_str_repuesto As String = "SELECT {0} FROM cnt_visitaFija_catalogo WHERE id_visitaFija = @p0 AND id_catalogo = 3"
+        Assert.Equal(70000.0, CDbl(Datos.f_obj_valor(String.Format(l_str_repuesto, "precio"), l_int_visita)))
+        l_frm.s_postback("grd_catalogo", "Delete$0")
+        Assert.False(CBool(Datos.f_obj_valor(String.Format(l_str_repuesto, "active"), l_int_visita)))
+
+        ' Correr la visita una semana: queda su fecha original.
+        l_frm.s_fijar("fec_fechaOT$txt_fecha", "08/03/2027")
+        l_frm.s_pulsar("bti_corrimiento")
+        Assert.Equal(#3/8/2027#, New cnt_visitaFija(l_int_visita, -1).a_dat_fecha_ff)
+        Assert.Equal(#3/1/2027#, CDate(Datos.f_obj_valor("SELECT fechaOriginal_ff FROM cnt_corrimientoVisitaFija WHERE id_visitaFija = @p0", l_int_visita)))
+
+        ' Eliminar una visita manual.
+        l_frm = f_frm_popup(l_int_ids(1), "pop_detalleVisita", CStr(l_int_manual))
+        l_frm.s_pulsar("ctl_componente$bti_eliminar")
+        Assert.Equal(False, Datos.f_obj_valor("SELECT active FROM cnt_visitaFija WHERE id = @p0", l_int_manual))
+
+        ' Ajustar por horómetro (montacargas) y por fecha (aire).
+        l_frm = f_frm_popup(l_int_ids(1), "pop_detalleVisita", CStr(l_int_porHoras))
+        l_frm.s_fijar("fec_fecha_lectura$txt_fecha", "10/12/2026")
+        l_frm.s_fijar("ctl_componente$txt_horometro", "300")
+        l_frm.s_fijar("ctl_componente$txt_promedio", "10")
+        l_frm.s_pulsar("bti_ajustarCronograma")
+        Assert.Equal(10.0, New cnt_contratoEquipo(l_int_ids(2), -1).a_dbl_promedio)
+        l_frm = f_frm_popup(l_int_ids(1), "pop_detalleVisita", CStr(l_int_visita))
+        Assert.DoesNotContain("fec_fecha_lectura", l_frm.a_str_html)
+        l_frm.s_pulsar("bti_ajustarCronograma")
+        Assert.DoesNotContain("bti_ajustarCronograma", l_frm.a_str_html)
+    End Sub
+
+End Class
