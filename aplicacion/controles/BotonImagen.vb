@@ -9,6 +9,15 @@ Namespace controles
         Inherits ImageButton
 
         ''' <summary>
+        ''' Sin texto propio, el botón toma como ayuda su ID sin el prefijo bti_ (las imágenes son de relleno).
+        ''' </summary>
+        Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
+            MyBase.OnPreRender(e)
+            If ToolTip = "" AndAlso ID IsNot Nothing Then ToolTip = ID.Replace("bti_", "")
+            If AlternateText = "" Then AlternateText = ToolTip
+        End Sub
+
+        ''' <summary>
         ''' Un botón deshabilitado se dibuja con el atributo disabled, para que el navegador no lo pulse.
         ''' </summary>
         Protected Overrides Sub AddAttributesToRender(ByVal writer As System.Web.UI.HtmlTextWriter)

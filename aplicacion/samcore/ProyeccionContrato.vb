@@ -104,7 +104,7 @@ Namespace samcore
                 If l_bol_numeroDia OrElse l_int_dia = 0 Then l_int_dia = -1
             End If
             If l_int_dia < 0 OrElse l_int_dia > If(l_bol_numeroDia, 31, 7) Then Return "Día no válido: " & f_str_texto(p_obj_valores(6))
-            If l_int_dia = 0 Then l_int_dia = If(l_bol_numeroDia, l_dat_inicial.Day, f_int_diaSemana(l_dat_inicial))
+            If l_int_dia = 0 Then l_int_dia = If(l_bol_numeroDia, l_dat_inicial.Day, CInt(l_dat_inicial.DayOfWeek) + 1)
             Dim l_bol_diaHabil As Boolean = {"si", "s", "x", "1", "true", "verdadero"}.Contains(f_str_normalizar(p_obj_valores(8)))
 
             '-- contrato, equipo del contrato, tempario y proveedor
@@ -163,11 +163,11 @@ Namespace samcore
                     Case enu_tipoPeriodo.dias
                         l_dat_fecha = p_dat_inicial.AddDays(l_int_n * p_int_periodo)
                     Case enu_tipoPeriodo.semanas
-                        l_dat_fecha = p_dat_inicial.AddDays((p_int_dia - f_int_diaSemana(p_dat_inicial) + 7) Mod 7 + 7 * l_int_n * p_int_periodo)
+                        l_dat_fecha = samm_logica.Contrato.f_dat_diaSemana(p_dat_inicial, p_int_dia).AddDays(7 * l_int_n * p_int_periodo)
                     Case Else
                         Dim l_dat_mes As Date = New Date(p_dat_inicial.Year, p_dat_inicial.Month, 1).AddMonths(l_int_n * p_int_periodo)
                         If l_dat_mes > p_dat_fin Then Exit For
-                        l_dat_fecha = f_dat_diaDelMes(l_dat_mes, p_int_dia, p_int_estrategia)
+                        l_dat_fecha = samm_logica.Contrato.f_dat_fechaDelMes(l_dat_mes, p_int_dia, p_int_estrategia)
                         If l_dat_fecha < p_dat_inicial Then Continue For
                 End Select
                 If p_bol_diaHabil AndAlso l_dat_fecha.DayOfWeek = DayOfWeek.Saturday Then l_dat_fecha = l_dat_fecha.AddDays(2)
@@ -176,29 +176,6 @@ Namespace samcore
                 If l_lst_fechas.Count = 0 OrElse l_dat_fecha > l_lst_fechas.Last() Then l_lst_fechas.Add(l_dat_fecha)
             Next
             Return l_lst_fechas
-        End Function
-
-        ''' <summary>
-        ''' Día del mes que empieza en p_dat_mes: el número dado (o el último del mes si no lo tiene) con
-        ''' la estrategia numeroDia; con las demás, el primero ... cuarto o el último día de la semana dado.
-        ''' </summary>
-        Private Shared Function f_dat_diaDelMes(ByVal p_dat_mes As Date, ByVal p_int_dia As Integer, ByVal p_int_estrategia As Integer) As Date
-            Dim l_dat_ultimo As Date = p_dat_mes.AddMonths(1).AddDays(-1)
-            Select Case p_int_estrategia
-                Case samm_logica.enu_estrategiaVisita.numeroDia
-                    Return p_dat_mes.AddDays(Math.Min(p_int_dia, l_dat_ultimo.Day) - 1)
-                Case samm_logica.enu_estrategiaVisita.ultimo
-                    Return l_dat_ultimo.AddDays(-((f_int_diaSemana(l_dat_ultimo) - p_int_dia + 7) Mod 7))
-                Case Else
-                    Return p_dat_mes.AddDays((p_int_dia - f_int_diaSemana(p_dat_mes) + 7) Mod 7 + 7 * (p_int_estrategia - 1))
-            End Select
-        End Function
-
-        ''' <summary>
-        ''' Día de la semana de una fecha: 1 = domingo ... 7 = sábado.
-        ''' </summary>
-        Private Shared Function f_int_diaSemana(ByVal p_dat_fecha As Date) As Integer
-            Return CInt(p_dat_fecha.DayOfWeek) + 1
         End Function
 
         ''' <summary>

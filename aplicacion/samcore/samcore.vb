@@ -14,7 +14,8 @@ Namespace samcore
         Public Shared Function f_str_textoRecurso(ByVal p_str_archivo As String, ByVal p_str_clave As String) As String
             Dim l_str_texto As String = Nothing
             Try
-                l_str_texto = New ResourceManager("Resources." & p_str_archivo.Trim(), GetType(Aplicacion).Assembly).GetString(p_str_clave.Trim(), Globalization.CultureInfo.CurrentUICulture)
+                Dim l_obj_recursos As New ResourceManager("Resources." & p_str_archivo.Trim(), GetType(Aplicacion).Assembly) With {.IgnoreCase = True}
+                l_str_texto = l_obj_recursos.GetString(p_str_clave.Trim(), Globalization.CultureInfo.CurrentUICulture)
             Catch ex As MissingManifestResourceException
             End Try
             Return If(l_str_texto, p_str_clave)

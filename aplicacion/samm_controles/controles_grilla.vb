@@ -47,17 +47,26 @@ Namespace samm_controles
         End Sub
 
         ''' <summary>
-        ''' La columna id (la segunda, tras la de selección) no se muestra; los encabezados
-        ''' "archivo,clave" se traducen.
+        ''' La columna id (la segunda, tras la de selección) no se muestra; los encabezados se traducen:
+        ''' "archivo,clave", o el nombre de la columna en res_campoGrilla.
         ''' </summary>
         Protected Sub grd_datos_RowCreated(ByVal sender As Object, ByVal e As GridViewRowEventArgs) Handles grd_datos.RowCreated
             If e.Row.Cells.Count > 1 Then e.Row.Cells(1).Visible = False
             If e.Row.RowType <> DataControlRowType.Header Then Return
             For Each l_cel_encabezado As TableCell In e.Row.Cells
-                If l_cel_encabezado.Text.Contains(",") Then
-                    Dim l_str_partes As String() = l_cel_encabezado.Text.Split(","c)
-                    l_cel_encabezado.Text = samm_web.web.f_str_textoDesdeArchivoRecurso(l_str_partes(0), l_str_partes(1))
-                End If
+                Dim l_str_partes As String() = If(l_cel_encabezado.Text.Contains(","), l_cel_encabezado.Text.Split(","c), {"res_campoGrilla", l_cel_encabezado.Text})
+                If l_str_partes(1) <> "" Then l_cel_encabezado.Text = samm_web.web.f_str_textoDesdeArchivoRecurso(l_str_partes(0), l_str_partes(1))
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' Las fechas se muestran dd/MM/yyyy.
+        ''' </summary>
+        Protected Sub grd_datos_RowDataBound(ByVal sender As Object, ByVal e As GridViewRowEventArgs) Handles grd_datos.RowDataBound
+            If e.Row.RowType <> DataControlRowType.DataRow Then Return
+            Dim l_drv_fila As DataRowView = CType(e.Row.DataItem, DataRowView)
+            For l_int_i As Integer = 0 To l_drv_fila.Row.Table.Columns.Count - 1
+                If TypeOf l_drv_fila(l_int_i) Is Date Then e.Row.Cells(l_int_i + 1).Text = CDate(l_drv_fila(l_int_i)).ToString("dd/MM/yyyy")
             Next
         End Sub
 

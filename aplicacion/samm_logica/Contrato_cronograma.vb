@@ -179,9 +179,9 @@ Namespace samm_logica
                 End While
             ElseIf p_obj_detalle.a_int_frecuencia = 2 Then
                 Dim l_dat_mes As New Date(p_dat_inicio.Year, p_dat_inicio.Month, 1)
-                If f_dat_fechaDelMes(l_dat_mes, p_obj_detalle) < p_dat_inicio Then l_dat_mes = l_dat_mes.AddMonths(1)
-                While f_dat_fechaDelMes(l_dat_mes, p_obj_detalle) <= p_dat_fin
-                    l_lst_fechas.Add(f_dat_fechaDelMes(l_dat_mes, p_obj_detalle))
+                If f_dat_fechaDelMes(l_dat_mes, p_obj_detalle.a_int_dia, p_obj_detalle.a_int_estrategia) < p_dat_inicio Then l_dat_mes = l_dat_mes.AddMonths(1)
+                While f_dat_fechaDelMes(l_dat_mes, p_obj_detalle.a_int_dia, p_obj_detalle.a_int_estrategia) <= p_dat_fin
+                    l_lst_fechas.Add(f_dat_fechaDelMes(l_dat_mes, p_obj_detalle.a_int_dia, p_obj_detalle.a_int_estrategia))
                     l_dat_mes = l_dat_mes.AddMonths(CInt(Math.Max(1, Math.Round(p_obj_detalle.a_dbl_cadaN))))
                 End While
             End If
@@ -192,16 +192,16 @@ Namespace samm_logica
         ''' Fecha de la visita mensual en el mes dado: el día número dia (el último si el mes no lo tiene) o el
         ''' enésimo día de la semana dia (el quinto que el mes no tiene es el último).
         ''' </summary>
-        Private Shared Function f_dat_fechaDelMes(ByVal p_dat_mes As Date, ByVal p_obj_detalle As cnt_contratoDetalleVisita) As Date
-            If p_obj_detalle.a_int_estrategia = 0 Then Return p_dat_mes.AddDays(Math.Min(p_obj_detalle.a_int_dia, Date.DaysInMonth(p_dat_mes.Year, p_dat_mes.Month)) - 1)
-            Dim l_dat_fecha As Date = f_dat_diaSemana(p_dat_mes, p_obj_detalle.a_int_dia).AddDays(7 * (p_obj_detalle.a_int_estrategia - 1))
+        Friend Shared Function f_dat_fechaDelMes(ByVal p_dat_mes As Date, ByVal p_int_dia As Integer, ByVal p_int_estrategia As Integer) As Date
+            If p_int_estrategia = 0 Then Return p_dat_mes.AddDays(Math.Min(p_int_dia, Date.DaysInMonth(p_dat_mes.Year, p_dat_mes.Month)) - 1)
+            Dim l_dat_fecha As Date = f_dat_diaSemana(p_dat_mes, p_int_dia).AddDays(7 * (p_int_estrategia - 1))
             Return If(l_dat_fecha.Month = p_dat_mes.Month, l_dat_fecha, l_dat_fecha.AddDays(-7))
         End Function
 
         ''' <summary>
         ''' Primer día de la semana p_int_dia (1 = domingo ... 7 = sábado, como WeekdayName) en o después de la fecha.
         ''' </summary>
-        Private Shared Function f_dat_diaSemana(ByVal p_dat_fecha As Date, ByVal p_int_dia As Integer) As Date
+        Friend Shared Function f_dat_diaSemana(ByVal p_dat_fecha As Date, ByVal p_int_dia As Integer) As Date
             Return p_dat_fecha.AddDays((p_int_dia - 1 - CInt(p_dat_fecha.DayOfWeek) + 7) Mod 7)
         End Function
 
