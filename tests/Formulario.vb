@@ -15,6 +15,7 @@ Public Class Formulario
     Private m_dic_campos As New Dictionary(Of String, String)
     Private m_dic_botones As New Dictionary(Of String, String)
     Private m_lst_destinos As New List(Of String)
+    Private m_lst_casillas As New List(Of String)
     Private ReadOnly m_dic_archivos As New Dictionary(Of String, KeyValuePair(Of String, Byte()))
 
     ''' <summary>HTML de la última respuesta.</summary>
@@ -39,6 +40,14 @@ Public Class Formulario
     ''' </summary>
     Public Sub s_fijar(ByVal p_str_fin As String, ByVal p_str_valor As String)
         m_dic_campos(f_str_nombre(m_dic_campos.Keys, p_str_fin)) = p_str_valor
+    End Sub
+
+    ''' <summary>
+    ''' Marca la casilla u opción cuyo nombre termina en el dado con su valor (Nothing la desmarca).
+    ''' </summary>
+    Public Sub s_marcar(ByVal p_str_fin As String, ByVal p_str_valor As String)
+        Dim l_str_nombre As String = f_str_nombre(m_lst_casillas, p_str_fin)
+        If p_str_valor Is Nothing Then m_dic_campos.Remove(l_str_nombre) Else m_dic_campos(l_str_nombre) = p_str_valor
     End Sub
 
     ''' <summary>
@@ -115,6 +124,7 @@ Public Class Formulario
         m_obj_url = p_obj_respuesta.RequestMessage.RequestUri
         m_dic_campos = New Dictionary(Of String, String)
         m_dic_botones = New Dictionary(Of String, String)
+        m_lst_casillas = New List(Of String)
         For Each l_mat_input As Match In Regex.Matches(a_str_html, "<input\b[^>]*>", RegexOptions.IgnoreCase)
             Dim l_str_nombre As String = f_str_atributo(l_mat_input.Value, "name")
             Dim l_str_tipo As String = (f_str_atributo(l_mat_input.Value, "type") & "").ToLower()
@@ -125,6 +135,7 @@ Public Class Formulario
                 Case "submit", "button"
                     m_dic_botones(l_str_nombre) = f_str_atributo(l_mat_input.Value, "value") & ""
                 Case "checkbox", "radio"
+                    m_lst_casillas.Add(l_str_nombre)
                     If f_bol_tiene(l_mat_input.Value, "checked") Then m_dic_campos(l_str_nombre) = If(f_str_atributo(l_mat_input.Value, "value"), "on")
                 Case Else
                     m_dic_campos(l_str_nombre) = f_str_atributo(l_mat_input.Value, "value") & ""

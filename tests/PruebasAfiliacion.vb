@@ -87,7 +87,7 @@ Public Class PruebasAfiliacion
 
         ' Temparios (J14): sin el 5, quedan 2.
         l_frm.s_postback("ctl02$lnk_temparios", "")
-        l_frm.s_fijar("ctl04$chb_proyectar", "")
+        l_frm.s_marcar("ctl04$chb_proyectar", Nothing)
         l_frm.s_pulsar("ctl_componente$bti_aceptar")
         Assert.Contains(">2</a>", l_frm.a_str_html)
 
@@ -116,7 +116,7 @@ Public Class PruebasAfiliacion
         Assert.Contains("Servicio de 1000 horas", l_frm.a_str_html)
         Assert.Contains("OT - 1001 (1420 h)", l_frm.a_str_html)
         Assert.Contains("10/09/2026", l_frm.a_str_html)
-        l_frm.s_fijar("ctl03$chb_proyectar", "")
+        l_frm.s_marcar("ctl03$chb_proyectar", Nothing)
         l_frm.s_pulsar("ctl_componente$bti_aceptar")
         Assert.Contains(">2</a>", l_frm.a_str_html)
     End Sub
@@ -152,7 +152,7 @@ Public Class PruebasAfiliacion
         Assert.Contains("01/03/2027", l_frm.a_str_html)
         l_frm.s_fijar("txt_visitafija", "Revisión general")
         l_frm.s_fijar("ctl_componente$bus_tempario$ddl_valor", "2")
-        l_frm.s_fijar("chb_unicavisita", "")
+        l_frm.s_marcar("chb_unicavisita", Nothing)
         l_frm.s_pulsar("bti_editarVisita")
         Assert.Equal(2, New cnt_visitaFija(l_int_otra, -1).a_int_id_catalogo_tempario)
 

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Text.RegularExpressions
 Imports Xunit
 Imports capadatos.samm_datos
@@ -59,14 +58,6 @@ Public Class PruebasVisitas
     Private Shared Function f_bol_habilitado(ByVal p_frm As Formulario, ByVal p_str_id As String) As Boolean
         Return Not Regex.Match(p_frm.a_str_html, "<input[^>]*id=""" & p_str_id & """[^>]*>").Value.ToLower().Contains("disabled")
     End Function
-
-    ''' <summary>
-    ''' Marca la opción de una lista de opciones que llegó sin ninguna marcada (Formulario solo guarda las
-    ''' marcadas).
-    ''' </summary>
-    Private Shared Sub s_marcar(ByVal p_frm As Formulario, ByVal p_str_nombre As String, ByVal p_str_valor As String)
-        CType(GetType(Formulario).GetField("m_dic_campos", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(p_frm), Dictionary(Of String, String))(p_str_nombre) = p_str_valor
-    End Sub
 
 #End Region
 
@@ -174,14 +165,14 @@ Public Class PruebasVisitas
         Dim l_int_ids As Integer() = f_int_equipo(l_int_contrato, 1, 2, 8)
         ' Por horómetro: 1080 h con 1000 h el 01/11/2026 y 8 h por día son 10 días después.
         Dim l_frm As Formulario = f_frm_nuevaVisita(l_int_contrato, l_int_ids(0), 3)
-        s_marcar(l_frm, "pop_popup$ctl_componente$rbl_ajustarManuales", "0")
+        l_frm.s_marcar("ctl_componente$rbl_ajustarManuales", "0")
         l_frm.s_fijar("ctl_componente$txt_horometro", "1080")
         l_frm.s_pulsar("ctl_componente$bti_guardar")
         Assert.DoesNotContain("ctl_componente", l_frm.a_str_html)
         Assert.Contains("11/11/2026", f_str_tabla(l_frm, "inc_visitas_grd_visitas"))
         ' Por fecha: 40 días después de la lectura son 1000 + 40 x 8 horas.
         l_frm = f_frm_nuevaVisita(l_int_contrato, l_int_ids(0), 4)
-        s_marcar(l_frm, "pop_popup$ctl_componente$rbl_ajustarManuales", "1")
+        l_frm.s_marcar("ctl_componente$rbl_ajustarManuales", "1")
         l_frm.s_fijar("ctl_componente$fec_fecha$txt_fecha", "11/12/2026")
         l_frm.s_pulsar("ctl_componente$bti_guardar")
         Dim l_dtt As DataTable = tablas.f_dtt_ejecutarcomando("SELECT fecha_ff, horometro FROM cnt_visitaFija WHERE id_contratoEquipo = @p0 ORDER BY fecha_ff", l_int_ids(1))
@@ -194,7 +185,7 @@ Public Class PruebasVisitas
         Dim l_int_contrato As Integer = f_int_contrato()
         Dim l_int_ids As Integer() = f_int_equipo(l_int_contrato, 1, 2, 0)
         Dim l_frm As Formulario = f_frm_nuevaVisita(l_int_contrato, l_int_ids(0), 3)
-        s_marcar(l_frm, "pop_popup$ctl_componente$rbl_ajustarManuales", "0")
+        l_frm.s_marcar("ctl_componente$rbl_ajustarManuales", "0")
         l_frm.s_fijar("ctl_componente$txt_horometro", "1080")
         l_frm.s_pulsar("ctl_componente$bti_guardar")
         Assert.Contains(samcore.Aplicacion.f_str_textoRecurso("res_mensajes", "ValidarpromedioHoras"), l_frm.a_str_html)
