@@ -1,4 +1,3 @@
-Imports System.Globalization
 Imports System.Text.RegularExpressions
 Imports capadatos.samm_datos
 Imports Xunit
@@ -98,15 +97,15 @@ Public Class PruebasContrato
         l_frm.s_pulsar("inc_pagos$bti_nuevo")
         l_frm.s_fijar("txt_pagosContrato", "Anticipo de prueba")
         l_frm.s_fijar("ctl_componente$fec_fecha_ff$txt_fecha", "20/02/2026")
-        l_frm.s_fijar("txt_valor", "1500000")
+        l_frm.s_fijar("txt_valor", "1500000,5")
         l_frm.s_pulsar("ctl_componente$bti_aceptar")
         ' El aceptar del popup refresca la lista de pagos.
-        Assert.Contains("<td>Anticipo de prueba</td><td>1500000</td><td>20/02/2026", f_str_grilla(l_frm, "inc_pagos_gri_pagos"))
+        Assert.Contains("<td>Anticipo de prueba</td><td>1500000,5</td><td>20/02/2026", f_str_grilla(l_frm, "inc_pagos_gri_pagos"))
         l_frm.s_postback("inc_pagos$gri_pagos$grd_datos", "Select$0")
         l_frm.s_pulsar("inc_pagos$bti_editar")
-        Assert.Equal(String.Format(New CultureInfo("es-CO"), "{0:C}", 1500000.0), l_frm.f_str_campo("txt_valor"))
+        Assert.Equal("$1.500.000,50", l_frm.f_str_campo("txt_valor"))
         l_frm.s_pulsar("ctl_componente$bti_aceptar")
-        Assert.Equal(1500000.0, CDbl(Datos.f_obj_valor("SELECT valor FROM cnt_pagosContrato WHERE id_contrato = @p0", l_int_contrato)))
+        Assert.Equal(1500000.5, CDbl(Datos.f_obj_valor("SELECT valor FROM cnt_pagosContrato WHERE id_contrato = @p0", l_int_contrato)))
     End Sub
 
     <Fact>
