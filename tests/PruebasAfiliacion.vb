@@ -1,3 +1,4 @@
+Imports System.Text.RegularExpressions
 Imports Xunit
 Imports capadatos.samm_datos
 Imports samm_catalogos
@@ -165,6 +166,13 @@ Public Class PruebasAfiliacion
         Assert.Equal(70000.0, CDbl(Datos.f_obj_valor(String.Format(l_str_repuesto, "precio"), l_int_visita)))
         l_frm.s_postback("grd_catalogo", "Delete$0")
         Assert.False(CBool(Datos.f_obj_valor(String.Format(l_str_repuesto, "active"), l_int_visita)))
+        ' El tipo de catálogo elegido (Insumo) filtra los repuestos.
+        l_frm.s_fijar("hdi_tipocatalogo", "2")
+        l_frm.s_fijar("bus_tipoCatalogo$ddl_valor", "2")
+        l_frm.s_postback("bus_tipoCatalogo$ddl_valor", "")
+        Dim l_str_repuestos As String = Regex.Match(l_frm.a_str_html, "bus_catalogo\$ddl_valor"".*?</select>", RegexOptions.Singleline).Value
+        Assert.Contains("Aceite 15W40", l_str_repuestos)
+        Assert.DoesNotContain("Filtro de aire", l_str_repuestos)
 
         ' Correr la visita una semana: queda su fecha original.
         l_frm.s_fijar("fec_fechaOT$txt_fecha", "08/03/2027")

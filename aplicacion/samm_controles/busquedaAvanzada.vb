@@ -195,10 +195,16 @@ Namespace samm_controles
 
 #Region "Eventos"
         ''' <summary>
-        ''' El usuario cambió el valor: se guarda y se avisa.
+        ''' El usuario cambió el valor: se guarda, el popup que lo contiene lo recuerda como su valor de
+        ''' búsqueda ("idCliente|valor") si la búsqueda copia su valor a un campo oculto, y se avisa.
         ''' </summary>
         Protected Sub ddl_valor_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ddl_valor.SelectedIndexChanged
             ViewState("ValorSeleccionado") = CInt(ddl_valor.SelectedValue)
+            Dim l_ctl_contenedor As System.Web.UI.Control = If(a_str_hidenSeleccionado = "", Nothing, Parent)
+            While l_ctl_contenedor IsNot Nothing AndAlso TypeOf l_ctl_contenedor IsNot samm_web.Componentes.popup
+                l_ctl_contenedor = l_ctl_contenedor.Parent
+            End While
+            If l_ctl_contenedor IsNot Nothing Then CType(l_ctl_contenedor, samm_web.Componentes.popup).a_str_valorbus = ClientID & "|" & ValorSeleccionado
             OnSeleccionar()
         End Sub
 
