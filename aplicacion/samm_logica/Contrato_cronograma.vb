@@ -347,9 +347,9 @@ Namespace samm_logica
             Dim l_str_mensaje As String = l_obj_visita.f_strActualizar()
             If l_str_mensaje <> "" OrElse Not p_bol_siguientes Then Return l_str_mensaje
             Try
-                Dim l_str_siguientes As String = " FROM cnt_visitaFija WHERE active = 1 AND [id_documento.ot] = 0 AND id_contratoEquipo = @p1 AND fecha_ff > @p2 AND id <> @p3"
-                tablas.f_lng_ejecutar("INSERT INTO cnt_corrimientoVisitaFija (eid, id_visitaFija, fechaOriginal_ff) SELECT @p0, id, fecha_ff" & l_str_siguientes, If(p_str_eid, ""), l_obj_visita.a_int_id_contratoEquipo, l_dat_original, l_obj_visita.a_int_id)
-                tablas.f_lng_ejecutar("UPDATE cnt_visitaFija SET fecha_ff = DATE_ADD(fecha_ff, INTERVAL @p0 DAY)" & l_str_siguientes.Substring(l_str_siguientes.IndexOf(" WHERE")), (p_dat_fecha.Date - l_dat_original.Date).Days, l_obj_visita.a_int_id_contratoEquipo, l_dat_original, l_obj_visita.a_int_id)
+                Dim l_str_siguientes As String = " WHERE active = 1 AND [id_documento.ot] = 0 AND id_contratoEquipo = @p1 AND fecha_ff > @p2 AND id <> @p3"
+                tablas.f_lng_ejecutar("INSERT INTO cnt_corrimientoVisitaFija (eid, id_visitaFija, fechaOriginal_ff) SELECT @p0, id, fecha_ff FROM cnt_visitaFija" & l_str_siguientes, If(p_str_eid, ""), l_obj_visita.a_int_id_contratoEquipo, l_dat_original, l_obj_visita.a_int_id)
+                tablas.f_lng_ejecutar("UPDATE cnt_visitaFija SET fecha_ff = DATE_ADD(fecha_ff, INTERVAL @p0 DAY)" & l_str_siguientes, (p_dat_fecha.Date - l_dat_original.Date).Days, l_obj_visita.a_int_id_contratoEquipo, l_dat_original, l_obj_visita.a_int_id)
             Catch ex As Exception
                 Return ex.Message
             End Try
