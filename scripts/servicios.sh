@@ -78,3 +78,5 @@ http {
 CONF
 nginx -c "$run/nginx.conf" &
 for i in $(seq 30); do curl -s -o /dev/null http://127.0.0.1:8080/ && break; sleep 1; done
+# La primera petición compila el marcado: se hace aquí y no en medio de las pruebas.
+curl -s -o /dev/null --max-time 600 "http://127.0.0.1:8080/forms/cnt/cnt_contrato.aspx?id=1" || true
