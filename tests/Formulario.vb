@@ -22,9 +22,10 @@ Public Class Formulario
     Public Property a_str_html As String
 
     ''' <summary>
-    ''' Abre la página dada (ruta bajo la raíz del sitio).
+    ''' Abre la página dada (ruta bajo la raíz del sitio), pedida por el navegador dado si lo hay.
     ''' </summary>
-    Public Sub New(ByVal p_str_ruta As String)
+    Public Sub New(ByVal p_str_ruta As String, Optional ByVal p_str_navegador As String = Nothing)
+        If p_str_navegador IsNot Nothing Then m_obj_cliente.DefaultRequestHeaders.Add("User-Agent", p_str_navegador)
         s_leer(m_obj_cliente.GetAsync(c_str_base & p_str_ruta).Result)
     End Sub
 

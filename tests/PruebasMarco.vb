@@ -63,4 +63,20 @@ Public Class PruebasMarco
         Assert.Equal("-1", l_frm.f_str_campo("inc_visitas$bus_equipo$ddl_valor"))
     End Sub
 
+    <Fact>
+    Public Sub BotonDeImagenCorreSuScriptYValidaSinEnviarPorSuCuenta()
+        ' Pedida por un navegador con script, la página valida en el cliente. Nueva visita de un aire
+        ' (sin horómetro): pop_crearVisita agrega al clic de guardar su script, que enciende la fecha.
+        Dim l_frm As New Formulario("forms/cnt/cnt_contrato.aspx?id=1", "Mozilla/5.0 (X11; Linux x86_64) AppleWebKit/537.36 (KHTML, like Gecko) Chrome/120.0 Safari/537.36")
+        l_frm.s_pulsar("inc_visitas$bti_nuevo")
+        l_frm.s_fijar("ctl_componente$bus_equipo$ddl_valor", "2")
+        l_frm.s_postback("ctl_componente$bus_equipo$ddl_valor", "")
+        Dim l_str_boton As String = Regex.Match(l_frm.a_str_html, "<input[^>]*id=""pop_popup_ctl_componente_bti_guardar""[^>]*>").Value
+        ' Un solo onclick: el script del código y luego la validación, que no envía (clientSubmit false):
+        ' envía el botón mismo, y el onsubmit de la página lo detiene si la validación falló.
+        Assert.Equal(1, Regex.Matches(l_str_boton, "\sonclick=").Count)
+        Assert.Matches("onclick=""ValidatorEnable\([^""]*\);javascript:WebForm_DoPostback\(&quot;pop_popup\$ctl_componente\$bti_guardar&quot;,&quot;&quot;,null,false,true,false,false,&quot;&quot;\)""", l_str_boton)
+        Assert.Contains("onsubmit=""javascript:return window.WebForm_OnSubmit();""", l_frm.a_str_html)
+    End Sub
+
 End Class

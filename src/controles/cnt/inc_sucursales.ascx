@@ -13,10 +13,10 @@
         <asp:BoundField DataField="tercero" HeaderText="Tercero" />
         <asp:BoundField DataField="numero" HeaderText="Equipos" />
         <asp:TemplateField HeaderText="Precio visita">
-            <ItemTemplate><asp:TextBox ID="txt_visita" runat="server" Text='<%# Eval("visita") %>' /></ItemTemplate>
+            <ItemTemplate><asp:TextBox ID="txt_visita" runat="server" Text='<%# Eval("visita") %>' /><asp:RequiredFieldValidator ID="rfv_visita" runat="server" ControlToValidate="txt_visita" ErrorMessage="Precio visita" Text="*" ValidationGroup="sucursales" /></ItemTemplate>
         </asp:TemplateField>
         <asp:TemplateField HeaderText="Precio servicio">
-            <ItemTemplate><asp:TextBox ID="txt_servicio" runat="server" Text='<%# Eval("servicio") %>' /></ItemTemplate>
+            <ItemTemplate><asp:TextBox ID="txt_servicio" runat="server" Text='<%# Eval("servicio") %>' /><asp:RequiredFieldValidator ID="rfv_servicio" runat="server" ControlToValidate="txt_servicio" ErrorMessage="Precio servicio" Text="*" ValidationGroup="sucursales" /></ItemTemplate>
         </asp:TemplateField>
         <asp:TemplateField HeaderText="Presupuesto">
             <ItemTemplate><asp:TextBox ID="txt_presupuesto" runat="server" ReadOnly="true" Text='<%# Eval("presupuesto", "{0:N0}") %>' /></ItemTemplate>
