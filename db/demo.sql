@@ -85,19 +85,24 @@ INSERT INTO ter_sucursal (id, eid, id_tercero, sucursal, sucursal_codigo, id_zon
 
 INSERT INTO cat_tipoCatalogo (id, eid, tipoCatalogo) VALUES
     (1, '1', 'Repuesto'),
-    (2, '1', 'Insumo');
+    (2, '1', 'Insumo'),
+    (3, '1', 'Equipo');
 
 INSERT INTO cat_subtipoCatalogo (id, eid, subtipoCatalogo, id_tipoCatalogo) VALUES
     (1, '1', 'Filtros', 1),
     (2, '1', 'Correas', 1),
-    (3, '1', 'Lubricantes y refrigerantes', 2);
+    (3, '1', 'Lubricantes y refrigerantes', 2),
+    (4, '1', 'Equipos', 3);
 
 INSERT INTO cat_catalogo (id, eid, catalogo, codigo, precio, id_subtipoCatalogo) VALUES
     (1, '1', 'Filtro de aceite', 'REP-001', 45000, 1),
     (2, '1', 'Filtro de aire', 'REP-002', 38000, 1),
     (3, '1', 'Correa de transmisión', 'REP-003', 72000, 2),
     (4, '1', 'Aceite 15W40 (galón)', 'INS-001', 95000, 3),
-    (5, '1', 'Refrigerante R-410A (kg)', 'INS-002', 60000, 3);
+    (5, '1', 'Refrigerante R-410A (kg)', 'INS-002', 60000, 3),
+    (6, '1', 'Montacargas eléctrico 2,5 t', 'EQU-001', 0, 4),
+    (7, '1', 'Aire acondicionado 24000 BTU', 'EQU-002', 0, 4),
+    (8, '1', 'Compresor de aire 10 HP', 'EQU-003', 0, 4);
 
 INSERT INTO cat_listaPrecio (id, eid, listaPrecio, porcentajeDescuento) VALUES
     (1, '1', 'Lista general', 0),
@@ -111,20 +116,20 @@ INSERT INTO [cat_catalogo.tempario] (id, eid, [catalogo.tempario], codigoInventa
     (4, '1', 'Servicio de 1000 horas', 'TMP-004', 0, 1000, 1, 1, 1, 1),
     (5, '1', 'Revisión anual', 'TMP-005', 365, 0, 0, 1, 0, 0);
 
--- Modelos de equipo: solo el 1 maneja horometro.
+-- Modelos de equipo, con el id de su articulo en cat_catalogo: solo el 6 maneja horometro.
 INSERT INTO [cat_catalogo.equipo] (id, eid, [catalogo.equipo], manejaHorometro) VALUES
-    (1, '1', 'Montacargas eléctrico 2,5 t', 1),
-    (2, '1', 'Aire acondicionado 24000 BTU', 0),
-    (3, '1', 'Compresor de aire 10 HP', 0);
+    (6, '1', 'Montacargas eléctrico 2,5 t', 1),
+    (7, '1', 'Aire acondicionado 24000 BTU', 0),
+    (8, '1', 'Compresor de aire 10 HP', 0);
 
 INSERT INTO [cat_catalogo.equipo_catalogo.tempario] (eid, [id_catalogo.equipo], [id_catalogo.tempario]) VALUES
-    ('1', 1, 3),
-    ('1', 1, 4),
-    ('1', 1, 5),
-    ('1', 2, 1),
-    ('1', 2, 2),
-    ('1', 3, 2),
-    ('1', 3, 5);
+    ('1', 6, 3),
+    ('1', 6, 4),
+    ('1', 6, 5),
+    ('1', 7, 1),
+    ('1', 7, 2),
+    ('1', 8, 2),
+    ('1', 8, 5);
 
 INSERT INTO cat_detalleTempario (eid, [id_catalogo.tempario], id_catalogo, cantidad) VALUES
     ('1', 1, 2, 1),
@@ -142,10 +147,10 @@ INSERT INTO cat_detalleTempario (eid, [id_catalogo.tempario], id_catalogo, canti
 -- ---------------------------------------------------------------------
 
 INSERT INTO equ_equipo (id, eid, equipo, equipo_serial, [id_catalogo.equipo], id_tercero, id_sucursal, id_zona, horometroActual, promedioHoras, ultimaLectura_fh, fechaPuestaMarcha_fh) VALUES
-    (1, '1', 'Montacargas MC-01', 'MC25-0001', 1, 1, 1, 2, 1520, 8, '2026-11-30', '2025-06-01'),
-    (2, '1', 'Aire acondicionado oficina gerencia', 'AA24-1001', 2, 1, 1, 2, 0, 0, '1900-01-01', NULL),
-    (3, '1', 'Aire acondicionado sala de ventas', 'AA24-1002', 2, 1, 2, 3, 0, 0, '1900-01-01', '2024-03-15'),
-    (4, '1', 'Compresor línea de empaque', 'CP10-0501', 3, 1, 3, 5, 0, 0, '1900-01-01', NULL);
+    (1, '1', 'Montacargas MC-01', 'MC25-0001', 6, 1, 1, 2, 1520, 8, '2026-11-30', '2025-06-01'),
+    (2, '1', 'Aire acondicionado oficina gerencia', 'AA24-1001', 7, 1, 1, 2, 0, 0, '1900-01-01', NULL),
+    (3, '1', 'Aire acondicionado sala de ventas', 'AA24-1002', 7, 1, 2, 3, 0, 0, '1900-01-01', '2024-03-15'),
+    (4, '1', 'Compresor línea de empaque', 'CP10-0501', 8, 1, 3, 5, 0, 0, '1900-01-01', NULL);
 
 -- Lecturas del montacargas; la del 2026-09-10 es la de la OT 1 (reporte tecnico 1).
 INSERT INTO equ_trazabilidad (eid, fecha_ff, horometro, id_equipo, id_documento, id_reporteTecnico, id_tercero, id_sucursal, id_tipoTrazabilidad) VALUES

@@ -189,7 +189,8 @@ CREATE TABLE [cat_catalogo.tempario] (
     incluirMenores TINYINT(1) NOT NULL DEFAULT 0
 );
 
--- Catalogo de equipos (modelos); manejaHorometro si el modelo lleva horometro.
+-- Catalogo de equipos (modelos); manejaHorometro si el modelo lleva horometro. Un modelo es un
+-- articulo: tiene el mismo id aqui y en cat_catalogo.
 CREATE TABLE [cat_catalogo.equipo] (
     id INT AUTO_INCREMENT PRIMARY KEY,
     active TINYINT(1) NOT NULL DEFAULT 1,

@@ -369,6 +369,7 @@ Partial Class controles_cnt_pop_detalleVisita
                         l_obj_visitaUnica.a_int_id_catalogo_tempario = bus_tempario.ValorSeleccionado
                         lbl_mensajeEditarVisita.Text = l_obj_visitaUnica.f_strActualizar(Nothing)
                     Next
+                    l_obj_visita.a_int_id_catalogo_tempario = bus_tempario.ValorSeleccionado
                 End If
             End If
             lbl_mensajeEditarVisita.Text = l_obj_visita.f_strActualizar(Nothing)
@@ -678,8 +679,9 @@ Partial Class controles_cnt_pop_detalleVisita
             End If
         ElseIf CType(Page, samm_web.FormularioASPX).popup.a_str_valorbus <> "" Then
             m_str_filtroCatalogo = CStr(CType(Page, samm_web.FormularioASPX).popup.a_str_valorbus.Split("|")(1))
-            ' f_str_idNumerico keeps the filter numeric, e.g. "7" gives "7" and "x" gives "0".
-            bus_catalogo.a_str_filtroTemporal = "cat_subtipoCatalogo_id_tipoCatalogo=" & f_str_idNumerico(m_str_filtroCatalogo)
+            ' f_str_idNumerico keeps the filter numeric, e.g. "7" gives "7" and "x" gives "0"; an
+            ' empty type lists every part.
+            bus_catalogo.a_str_filtroTemporal = If(m_str_filtroCatalogo = "", "", "cat_subtipoCatalogo_id_tipoCatalogo=" & f_str_idNumerico(m_str_filtroCatalogo))
             bus_catalogo.s_enlazar()
         End If
     End Sub

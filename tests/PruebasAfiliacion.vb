@@ -14,7 +14,7 @@ Public Class PruebasAfiliacion
     End Sub
 
     ''' <summary>
-    ''' Contrato propio (CNT-AF) con una afiliación de equipos nuevos de los modelos dados (el 1 lleva
+    ''' Contrato propio (CNT-AF) con una afiliación de equipos nuevos de los modelos dados (el 6 lleva
     ''' horómetro), leídos en 100 h el 01/11/2026; devuelve {afiliación, contrato, contratoEquipo...}.
     ''' </summary>
     Private Shared Function f_int_nuevaAfiliacion(ByVal p_bol_porTrabajo As Boolean, ByVal ParamArray p_int_modelos As Integer()) As Integer()
@@ -53,7 +53,7 @@ Public Class PruebasAfiliacion
 
     <Fact>
     Public Sub QuitarEquipoYTerminarAfiliacion()
-        Dim l_int_id As Integer = f_int_nuevaAfiliacion(True, 1, 2)(0)
+        Dim l_int_id As Integer = f_int_nuevaAfiliacion(True, 6, 7)(0)
         Dim l_afi As New afiliacion(l_int_id)
         Assert.Equal(0, l_afi.a_int_idTempario)
         Dim l_str_equipos As String() = l_afi.f_strV_getEquipos()
@@ -69,15 +69,15 @@ Public Class PruebasAfiliacion
 
     <Fact>
     Public Sub J15InformacionDeEquiposDeLaAfiliacion()
-        Dim l_int_ids As Integer() = f_int_nuevaAfiliacion(True, 1, 2)
+        Dim l_int_ids As Integer() = f_int_nuevaAfiliacion(True, 6, 7)
         Dim l_str_url As String = "forms/cnt/cnt_afiliacion.aspx?id=" & l_int_ids(0)
         Dim l_frm As New Formulario(l_str_url)
-        Assert.Contains("Equipo AF-2", l_frm.a_str_html)
+        Assert.Contains("Equipo AF-7", l_frm.a_str_html)
 
         ' Lecturas: una menor que la anterior se rechaza; una válida queda en el equipo.
         l_frm.s_fijar("ctl02$txt_horometro", "90")
         l_frm.s_pulsar("bti_guardargrilla")
-        Assert.Contains("menor que una lectura anterior para el equipo: Equipo AF-1", l_frm.a_str_html)
+        Assert.Contains("menor que una lectura anterior para el equipo: Equipo AF-6", l_frm.a_str_html)
         l_frm.s_fijar("ctl02$txt_horometro", "250,5")
         l_frm.s_fijar("ctl02$fec$txt_fecha", "01/12/2026")
         l_frm.s_fijar("ctl02$txt_promedio", "5")
@@ -95,7 +95,7 @@ Public Class PruebasAfiliacion
         ' Quitar el segundo equipo; generar y terminar.
         l_frm.s_postback("grd_equipos", "Select$1")
         l_frm.s_pulsar("bti_eliminar")
-        Assert.DoesNotContain("Equipo AF-2", l_frm.a_str_html)
+        Assert.DoesNotContain("Equipo AF-7", l_frm.a_str_html)
         Assert.Equal(0, CInt(Datos.f_obj_valor("SELECT id_contratoDetalleVisita FROM cnt_contratoEquipo WHERE id = @p0", l_int_ids(3))))
         l_frm.s_pulsar("bti_generar")
         Assert.Contains("Los datos se actualizaron correctamente.", l_frm.a_str_html)
@@ -124,7 +124,7 @@ Public Class PruebasAfiliacion
 
     <Fact>
     Public Sub J12RenovarContrato()
-        Dim l_int_ids As Integer() = f_int_nuevaAfiliacion(False, 2)
+        Dim l_int_ids As Integer() = f_int_nuevaAfiliacion(False, 7)
         tablas.f_lng_ejecutar("UPDATE cnt_visitaFija SET [id_documento.ot] = 1 WHERE id = @p0", f_int_visita(l_int_ids(2), l_int_ids(0), False, 1, #6/1/2027#))
         Dim l_frm As Formulario = f_frm_popup(l_int_ids(1), "pop_renovarContrato", CStr(l_int_ids(1)))
         Assert.Equal("31/12/2027", l_frm.f_str_campo("fec_fecha$txt_fecha"))
@@ -141,21 +141,16 @@ Public Class PruebasAfiliacion
     <Fact>
     Public Sub J10DetalleDeVisita()
         ' Afiliación por trabajo del montacargas (ce 2) y de un aire (ce 3).
-        Dim l_int_ids As Integer() = f_int_nuevaAfiliacion(True, 1, 2)
+        Dim l_int_ids As Integer() = f_int_nuevaAfiliacion(True, 6, 7)
         Dim l_int_porHoras As Integer = f_int_visita(l_int_ids(2), l_int_ids(0), True, 3, #2/1/2027#)
         Dim l_int_visita As Integer = f_int_visita(l_int_ids(3), l_int_ids(0), False, 1, #3/1/2027#)
-        Dim l_int_otra As Integer = f_int_visita(l_int_ids(3), l_int_ids(0), False, 1, #4/1/2027#)
         Dim l_int_manual As Integer = f_int_visita(l_int_ids(3), 0, False, 1, #5/1/2027#)
 
-        ' Información; texto y tempario de todas las visitas con el mismo tempario.
+        ' Información: la ayuda del equipo es su modelo y su nombre.
         Dim l_frm As Formulario = f_frm_popup(l_int_ids(1), "pop_detalleVisita", CStr(l_int_visita))
         Assert.Contains("Industrias Andinas S.A.S.", l_frm.a_str_html)
         Assert.Contains("01/03/2027", l_frm.a_str_html)
-        l_frm.s_fijar("txt_visitafija", "Revisión general")
-        l_frm.s_fijar("ctl_componente$bus_tempario$ddl_valor", "2")
-        l_frm.s_marcar("chb_unicavisita", Nothing)
-        l_frm.s_pulsar("bti_editarVisita")
-        Assert.Equal(2, New cnt_visitaFija(l_int_otra, -1).a_int_id_catalogo_tempario)
+        Assert.Contains("title=""Aire acondicionado 24000 BTU - Equipo AF-7""", l_frm.a_str_html)
 
         ' Repuestos: agregar, poner precio, quitar.
         l_frm.s_fijar("ctl_componente$bus_catalogo$ddl_valor", "3")
@@ -166,13 +161,6 @@ Public Class PruebasAfiliacion
         Assert.Equal(70000.0, CDbl(Datos.f_obj_valor(String.Format(l_str_repuesto, "precio"), l_int_visita)))
         l_frm.s_postback("grd_catalogo", "Delete$0")
         Assert.False(CBool(Datos.f_obj_valor(String.Format(l_str_repuesto, "active"), l_int_visita)))
-        ' El tipo de catálogo elegido (Insumo) filtra los repuestos.
-        l_frm.s_fijar("hdi_tipocatalogo", "2")
-        l_frm.s_fijar("bus_tipoCatalogo$ddl_valor", "2")
-        l_frm.s_postback("bus_tipoCatalogo$ddl_valor", "")
-        Dim l_str_repuestos As String = Regex.Match(l_frm.a_str_html, "bus_catalogo\$ddl_valor"".*?</select>", RegexOptions.Singleline).Value
-        Assert.Contains("Aceite 15W40", l_str_repuestos)
-        Assert.DoesNotContain("Filtro de aire", l_str_repuestos)
 
         ' Correr la visita una semana: queda su fecha original.
         l_frm.s_fijar("fec_fechaOT$txt_fecha", "08/03/2027")
@@ -196,6 +184,37 @@ Public Class PruebasAfiliacion
         Assert.DoesNotContain("fec_fecha_lectura", l_frm.a_str_html)
         l_frm.s_pulsar("bti_ajustarCronograma")
         Assert.DoesNotContain("bti_ajustarCronograma", l_frm.a_str_html)
+    End Sub
+
+    <Fact>
+    Public Sub J10TemparioDeTodasLasVisitasTipoDeCatalogoYVisitaConOt()
+        Dim l_int_ids As Integer() = f_int_nuevaAfiliacion(True, 7)
+        Dim l_int_visita As Integer = f_int_visita(l_int_ids(2), l_int_ids(0), False, 1, #3/1/2027#)
+        Dim l_int_otra As Integer = f_int_visita(l_int_ids(2), l_int_ids(0), False, 1, #4/1/2027#)
+
+        ' Texto y tempario de todas las visitas con el mismo tempario, la abierta también.
+        Dim l_frm As Formulario = f_frm_popup(l_int_ids(1), "pop_detalleVisita", CStr(l_int_visita))
+        l_frm.s_fijar("txt_visitafija", "Revisión general")
+        l_frm.s_fijar("ctl_componente$bus_tempario$ddl_valor", "2")
+        l_frm.s_marcar("chb_unicavisita", Nothing)
+        l_frm.s_pulsar("bti_editarVisita")
+        Assert.Equal({2, 2}, {l_int_visita, l_int_otra}.Select(Function(v) New cnt_visitaFija(v, -1).a_int_id_catalogo_tempario).ToArray())
+
+        ' El tipo de catálogo elegido (Insumo) filtra los repuestos; vuelto a blanco (el script de la
+        ' página copia "" al campo oculto) los lista todos.
+        For Each l_str_tipo As String() In {({"2", "2"}), ({"-1", ""})}
+            l_frm.s_fijar("bus_tipoCatalogo$ddl_valor", l_str_tipo(0))
+            l_frm.s_fijar("hdi_tipocatalogo", l_str_tipo(1))
+            l_frm.s_postback("bus_tipoCatalogo$ddl_valor", "")
+            Dim l_str_repuestos As String = Regex.Match(l_frm.a_str_html, "bus_catalogo\$ddl_valor"".*?</select>", RegexOptions.Singleline).Value
+            Assert.Contains("Aceite 15W40", l_str_repuestos)
+            Assert.Equal(l_str_tipo(1) = "", l_str_repuestos.Contains("Filtro de aire"))
+        Next
+
+        ' Con su OT, las búsquedas de repuestos de la visita se dibujan deshabilitadas.
+        tablas.f_lng_ejecutar("UPDATE cnt_visitaFija SET [id_documento.ot] = 1 WHERE id = @p0", l_int_visita)
+        l_frm = f_frm_popup(l_int_ids(1), "pop_detalleVisita", CStr(l_int_visita))
+        Assert.Equal(2, Regex.Matches(l_frm.a_str_html, "<select[^>]*bus_(tipoCatalogo|catalogo)\$ddl_valor""[^>]*\sdisabled=").Count)
     End Sub
 
 End Class

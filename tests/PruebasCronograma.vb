@@ -22,7 +22,7 @@ Public Class PruebasCronograma
     ''' </summary>
     Private Shared Function f_intV_afiliacion(ByVal p_objV_estrategia As Object(), Optional ByVal p_bol_horometro As Boolean = False, Optional ByVal p_dat_inicio As Date = #1/1/2027#, Optional ByVal p_dat_fin As Date = #6/30/2027#) As Integer()
         Dim l_int_contrato As Integer = f_int_insertar("INSERT INTO cnt_contrato (eid, contrato, fechaInicio_ff, fechaFin_ff, id_subtipoDocumento) VALUES ('1', 'Prueba de cronograma', @p0, @p1, 3)", p_dat_inicio, p_dat_fin)
-        Dim l_int_equipo As Integer = f_int_insertar("INSERT INTO equ_equipo (eid, equipo, [id_catalogo.equipo], horometroActual, ultimaLectura_fh) VALUES ('1', 'Equipo de prueba', @p0, 1000, @p1)", If(p_bol_horometro, 1, 2), p_dat_inicio)
+        Dim l_int_equipo As Integer = f_int_insertar("INSERT INTO equ_equipo (eid, equipo, [id_catalogo.equipo], horometroActual, ultimaLectura_fh) VALUES ('1', 'Equipo de prueba', @p0, 1000, @p1)", If(p_bol_horometro, 6, 7), p_dat_inicio)
         Dim l_int_detalle As Integer = f_int_insertar("INSERT INTO cnt_contratoDetalleVisita (eid, porTrabajo, incluirMenores, frecuencia, cadaN, dia, aproximarA, estrategia, id_contrato, fecha_ff) VALUES ('1', @p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8)", p_objV_estrategia.Concat({l_int_contrato, p_dat_inicio}).ToArray())
         Dim l_int_ce As Integer = f_int_insertar("INSERT INTO cnt_contratoEquipo (eid, id_contrato, id_equipo, id_contratoDetalleVisita, promedio, fecha_ff) VALUES ('1', @p0, @p1, @p2, 10, @p3)", l_int_contrato, l_int_equipo, l_int_detalle, p_dat_inicio)
         Return {l_int_contrato, l_int_detalle, l_int_ce, l_int_equipo}

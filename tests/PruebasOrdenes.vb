@@ -119,8 +119,8 @@ Public Class PruebasOrdenes
 
     <Fact>
     Public Sub SitioTemparioPorHorasCreaLecturaOrdenReporteYTrazabilidad()
-        ' Equipo propio con horómetro (modelo 1: temparios 3 y 4 por horas) y una lectura de 500 h.
-        Dim l_int_equipo As Integer = CInt(tablas.f_lng_ejecutar("INSERT INTO equ_equipo (eid, equipo, [id_catalogo.equipo], id_tercero, id_sucursal, horometroActual) VALUES ('1', 'Montacargas de prueba', 1, 1, 1, 500)"))
+        ' Equipo propio con horómetro (modelo 6: temparios 3 y 4 por horas) y una lectura de 500 h.
+        Dim l_int_equipo As Integer = CInt(tablas.f_lng_ejecutar("INSERT INTO equ_equipo (eid, equipo, [id_catalogo.equipo], id_tercero, id_sucursal, horometroActual) VALUES ('1', 'Montacargas de prueba', 6, 1, 1, 500)"))
         tablas.f_lng_ejecutar("INSERT INTO equ_trazabilidad (eid, fecha_ff, horometro, id_equipo) VALUES ('1', '2026-06-01', 500, @p0)", l_int_equipo)
         Dim l_str_ruta As String = "forms/cnt/cnt_contrato.aspx?id=1&control=cnt/pop_temparios.ascx&parametro=" & l_int_equipo & "|3%2301/07/2026|1"
         Dim l_frm As New Formulario(l_str_ruta)

@@ -73,7 +73,7 @@ Public Class PruebasVisitas
 
     <Fact>
     Public Sub QuitarEquipoDesactivaSoloSusVisitasFuturasSinOt()
-        Dim l_int_ce As Integer = f_int_equipo(f_int_contrato(), 2, 2, 0)(1)
+        Dim l_int_ce As Integer = f_int_equipo(f_int_contrato(), 7, 2, 0)(1)
         Dim l_int_pasada As Integer = f_int_visita(l_int_ce, Date.Today.AddDays(-10))
         Dim l_int_conOt As Integer = f_int_visita(l_int_ce, Date.Today.AddDays(10), 1)
         Dim l_int_sinOt As Integer = f_int_visita(l_int_ce, Date.Today.AddDays(20))
@@ -86,7 +86,7 @@ Public Class PruebasVisitas
 
     <Fact>
     Public Sub FechaUltimaLecturaEsLaMasRecienteDeEquipoYTrazabilidad()
-        Dim l_int_equipo As Integer = f_int_equipo(f_int_contrato(), 1, 2, 8)(0)
+        Dim l_int_equipo As Integer = f_int_equipo(f_int_contrato(), 6, 2, 8)(0)
         Assert.Equal(#11/1/2026#, Equipo.f_dat_fechaUltimaLectura(l_int_equipo, "1"))
         tablas.f_lng_ejecutar("INSERT INTO equ_trazabilidad (eid, fecha_ff, horometro, id_equipo) VALUES ('1', '2026-11-20', 1100, @p0), ('1', '2026-12-01', 0, @p0)", l_int_equipo)
         Assert.Equal(#11/20/2026#, Equipo.f_dat_fechaUltimaLectura(l_int_equipo, "1"))
@@ -98,8 +98,8 @@ Public Class PruebasVisitas
     <Fact>
     Public Sub J7_FiltraPorZonaConSubzonasGuardaPrecioYQuitaEquipo()
         Dim l_int_contrato As Integer = f_int_contrato()
-        Dim l_int_medellin As Integer() = f_int_equipo(l_int_contrato, 2, 3, 0)
-        Dim l_int_barranquilla As Integer = f_int_equipo(l_int_contrato, 2, 5, 0)(0)
+        Dim l_int_medellin As Integer() = f_int_equipo(l_int_contrato, 7, 3, 0)
+        Dim l_int_barranquilla As Integer = f_int_equipo(l_int_contrato, 7, 5, 0)(0)
         Dim l_int_visita As Integer = f_int_visita(l_int_medellin(1), Date.Today.AddDays(5))
         Dim l_frm As New Formulario("forms/cnt/cnt_contrato.aspx?id=" & l_int_contrato)
         ' Región Andina (01) trae también Medellín (0102), no Barranquilla (0303).
@@ -122,7 +122,7 @@ Public Class PruebasVisitas
     <Fact>
     Public Sub J8_FiltraPaginaYSeleccionHabilitaBotones()
         Dim l_int_contrato As Integer = f_int_contrato()
-        Dim l_int_ce As Integer = f_int_equipo(l_int_contrato, 2, 2, 0)(1)
+        Dim l_int_ce As Integer = f_int_equipo(l_int_contrato, 7, 2, 0)(1)
         For l_int_dia As Integer = 1 To 11
             f_int_visita(l_int_ce, Date.Today.AddDays(l_int_dia))
         Next
@@ -162,7 +162,7 @@ Public Class PruebasVisitas
     <Fact>
     Public Sub J9_CreaVisitaPorHorometroYPorFecha()
         Dim l_int_contrato As Integer = f_int_contrato()
-        Dim l_int_ids As Integer() = f_int_equipo(l_int_contrato, 1, 2, 8)
+        Dim l_int_ids As Integer() = f_int_equipo(l_int_contrato, 6, 2, 8)
         ' Por horómetro: 1080 h con 1000 h el 01/11/2026 y 8 h por día son 10 días después.
         Dim l_frm As Formulario = f_frm_nuevaVisita(l_int_contrato, l_int_ids(0), 3)
         l_frm.s_marcar("ctl_componente$rbl_ajustarManuales", "0")
@@ -183,7 +183,7 @@ Public Class PruebasVisitas
     <Fact>
     Public Sub J9_RechazaEquipoSinPromedio()
         Dim l_int_contrato As Integer = f_int_contrato()
-        Dim l_int_ids As Integer() = f_int_equipo(l_int_contrato, 1, 2, 0)
+        Dim l_int_ids As Integer() = f_int_equipo(l_int_contrato, 6, 2, 0)
         Dim l_frm As Formulario = f_frm_nuevaVisita(l_int_contrato, l_int_ids(0), 3)
         l_frm.s_marcar("ctl_componente$rbl_ajustarManuales", "0")
         l_frm.s_fijar("ctl_componente$txt_horometro", "1080")
@@ -195,7 +195,7 @@ Public Class PruebasVisitas
     <Fact>
     Public Sub J11_EliminaVisitaManualYRefrescaLista()
         Dim l_int_contrato As Integer = f_int_contrato()
-        Dim l_int_visita As Integer = f_int_visita(f_int_equipo(l_int_contrato, 2, 2, 0)(1), Date.Today.AddDays(3))
+        Dim l_int_visita As Integer = f_int_visita(f_int_equipo(l_int_contrato, 7, 2, 0)(1), Date.Today.AddDays(3))
         Dim l_frm As New Formulario("forms/cnt/cnt_contrato.aspx?id=" & l_int_contrato)
         l_frm.s_postback("inc_visitas$grd_visitas", "Select$0")
         l_frm.s_pulsar("inc_visitas$bti_eliminar")

@@ -196,7 +196,8 @@ Namespace samm_controles
 #Region "Eventos"
         ''' <summary>
         ''' El usuario cambió el valor: se guarda, el popup que lo contiene lo recuerda como su valor de
-        ''' búsqueda ("idCliente|valor") si la búsqueda copia su valor a un campo oculto, y se avisa.
+        ''' búsqueda ("idCliente|valor", vacío sin elección) si la búsqueda copia su valor a un campo
+        ''' oculto, y se avisa.
         ''' </summary>
         Protected Sub ddl_valor_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ddl_valor.SelectedIndexChanged
             ViewState("ValorSeleccionado") = CInt(ddl_valor.SelectedValue)
@@ -204,19 +205,21 @@ Namespace samm_controles
             While l_ctl_contenedor IsNot Nothing AndAlso TypeOf l_ctl_contenedor IsNot samm_web.Componentes.popup
                 l_ctl_contenedor = l_ctl_contenedor.Parent
             End While
-            If l_ctl_contenedor IsNot Nothing Then CType(l_ctl_contenedor, samm_web.Componentes.popup).a_str_valorbus = ClientID & "|" & ValorSeleccionado
+            If l_ctl_contenedor IsNot Nothing Then CType(l_ctl_contenedor, samm_web.Componentes.popup).a_str_valorbus = ClientID & "|" & If(ValorSeleccionado = -1, "", CStr(ValorSeleccionado))
             OnSeleccionar()
         End Sub
 
         ''' <summary>
-        ''' Aplica el estado a la lista: habilitada, validador, copia al campo oculto y envío al cambiar.
+        ''' Aplica el estado a la lista: habilitada (la deshabilitada lleva disabled, que Mono no pone),
+        ''' validador, copia al campo oculto (vacía sin elección) y envío al cambiar.
         ''' </summary>
         Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
             MyBase.OnPreRender(e)
             ddl_valor.Enabled = Not a_bol_deshabilitar
+            If a_bol_deshabilitar Then ddl_valor.Attributes("disabled") = "disabled" Else ddl_valor.Attributes.Remove("disabled")
             rfv_valor.Enabled = a_bln_obligatorio AndAlso Not a_bol_deshabilitar
             Dim l_str_copia As String = ""
-            If a_str_hidenSeleccionado <> "" Then l_str_copia = "var h=document.getElementById('" & a_str_hidenSeleccionado & "');if(h)h.value=this.value;"
+            If a_str_hidenSeleccionado <> "" Then l_str_copia = "var h=document.getElementById('" & a_str_hidenSeleccionado & "');if(h)h.value=(this.value=='-1'?'':this.value);"
             ddl_valor.Attributes("onchange") = l_str_copia & Page.ClientScript.GetPostBackEventReference(ddl_valor, "") & ";"
         End Sub
 #End Region
