@@ -43,12 +43,12 @@ Public Class PruebasAfiliacion
     End Function
 
     <Theory>
-    <InlineData(1300, "horometroMenorAnterior")>
-    <InlineData(1500, "horometroMayorPosterior")>
+    <InlineData(1300, "El horómetro es menor que una lectura anterior")>
+    <InlineData(1500, "El horómetro es mayor que una lectura posterior")>
     <InlineData(1350, "")>
-    Public Sub LecturaEntreLaAnteriorYLaPosterior(ByVal p_dbl_horometro As Double, ByVal p_str_clave As String)
+    Public Sub LecturaEntreLaAnteriorYLaPosterior(ByVal p_dbl_horometro As Double, ByVal p_str_mensaje As String)
         ' El montacargas marcó 1310 el 30/06/2026 y 1420 el 10/09/2026.
-        Assert.Equal(p_str_clave, Equipo.f_str_horometroValido(p_dbl_horometro, 1, #7/1/2026#))
+        Assert.Equal(p_str_mensaje, Equipo.f_str_horometroValido(p_dbl_horometro, 1, #7/1/2026#))
     End Sub
 
     <Fact>

@@ -134,9 +134,24 @@ Public Class PruebasCargue
         Assert.EndsWith("Se crearon 0 visita(s) del 08/06/2026 al 29/06/2026 (4 ya existían)", l_obj_contrato.f_str_proyectarVisitasPeriodicas(l_dtt_hoja, 1, "", "1"))
     End Sub
 
+    ''' <summary>
+    ''' El cargue en el proceso (s_cargarInformacion(eid)) sin su página: la hoja sin sus filas vacías.
+    ''' </summary>
+    Private Class cargueEnProceso
+        Inherits samm_controles.cargueArchivos
+
+        Public Function f_dtt_sinFilasVacias(ByVal p_dtt_hoja As DataTable) As DataTable
+            m_dtt_archivo = New tablaHoja()
+            m_dtt_archivo.Merge(p_dtt_hoja)
+            m_dtt_archivo.AcceptChanges()
+            s_removerFilasVacias()
+            Return m_dtt_archivo
+        End Function
+    End Class
+
     <Fact>
     Public Sub ReportaConSuFilaLasQueNoSePuedenProyectar()
-        ' Con los encabezados originales de la hoja, como los pasa el cargue en el proceso.
+        ' Con los encabezados originales de la hoja y sin sus filas vacías (la 6), como en el cargue en el proceso.
         Dim l_str_filas As String()() = {
             f_str_fila("TMP-001", "01/03/2026", "Dias", "7", "", "", ""),
             f_str_fila("TMP-001", "01/03/2026", "Dias", "7", "", "", ""),
@@ -148,7 +163,7 @@ Public Class PruebasCargue
         l_str_filas(0)(0) = "CNT-NO-EXISTE"
         l_str_filas(1)(1) = "NO-EXISTE"
         l_str_filas(3)(9) = "000-0"
-        Dim l_lst_log As List(Of KeyValuePair(Of Integer, String)) = New samcore.ProyeccionContrato().f_lst_proyectar(f_dtt_hoja(m_str_encabezados, l_str_filas), 1, "", "1")
+        Dim l_lst_log As List(Of KeyValuePair(Of Integer, String)) = New samcore.ProyeccionContrato().f_lst_proyectar(New cargueEnProceso().f_dtt_sinFilasVacias(f_dtt_hoja(m_str_encabezados, l_str_filas)), 1, "", "1")
         Assert.Equal({"2 No existe el contrato CNT-NO-EXISTE",
                       "3 No existe el equipo con serial NO-EXISTE en el contrato " & m_str_numero,
                       "4 No existe el tempario con código de inventario NO-EXISTE",

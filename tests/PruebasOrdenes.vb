@@ -128,7 +128,7 @@ Public Class PruebasOrdenes
         l_frm.s_fijar("ctl02$fec_ultimoHora$txt_fecha", "01/07/2026")
         l_frm.s_fijar("ctl02$txt_horometro", "400")
         l_frm.s_pulsar("ctl_componente$bti_aceptar")
-        Assert.Contains("horometroMenorAnterior", l_frm.a_str_html)
+        Assert.Contains("El horómetro es menor que una lectura anterior", l_frm.a_str_html)
         Assert.Equal(0L, CLng(Datos.f_obj_valor("SELECT COUNT(*) FROM [doc_documento.ot] WHERE id_equipo = @p0", l_int_equipo)))
         l_frm.s_fijar("ctl02$txt_horometro", "600")
         l_frm.s_pulsar("ctl_componente$bti_aceptar")

@@ -36,8 +36,8 @@ Namespace samcore
         End Function
 
         ''' <summary>
-        ''' Proyecta las visitas de cada fila; por fila no vacía, su posición en la hoja (los
-        ''' encabezados son la fila 1) y lo que pasó con ella.
+        ''' Proyecta las visitas de cada fila; por fila no vacía ni borrada, su posición en la hoja
+        ''' (los encabezados son la fila 1, y una fila borrada conserva su lugar) y lo que pasó con ella.
         ''' </summary>
         Public Function f_lst_proyectar(ByVal p_dtt_datos As DataTable, ByVal p_int_idUsuario As Integer, ByVal p_str_licencia As String, ByVal p_str_eid As String) As List(Of KeyValuePair(Of Integer, String))
             Dim l_lst_log As New List(Of KeyValuePair(Of Integer, String))
@@ -52,6 +52,7 @@ Namespace samcore
             Next
             For l_int_f As Integer = 0 To p_dtt_datos.Rows.Count - 1
                 Dim l_dtr_fila As DataRow = p_dtt_datos.Rows(l_int_f)
+                If l_dtr_fila.RowState = DataRowState.Deleted Then Continue For
                 Dim l_obj_valores As Object() = l_dtc_columnas.Select(Function(c) l_dtr_fila(c)).ToArray()
                 If l_obj_valores.All(Function(v) f_str_texto(v) = "") Then Continue For
                 Dim l_str_mensaje As String

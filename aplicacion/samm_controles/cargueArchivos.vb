@@ -98,14 +98,15 @@ Namespace samm_controles
         End Function
 
         ''' <summary>
-        ''' Quita de m_dtt_archivo las filas sin ningún valor.
+        ''' Quita de m_dtt_archivo las filas sin ningún valor: quedan borradas (DataRowState.Deleted)
+        ''' hasta que se acepten los cambios, y así cada fila conserva su índice, que da su posición
+        ''' en la hoja.
         ''' </summary>
         Protected Sub s_removerFilasVacias()
             If m_dtt_archivo Is Nothing Then Return
             For Each l_dtr_fila As DataRow In m_dtt_archivo.Select()
-                If l_dtr_fila.ItemArray.All(Function(v) (v & "").ToString().Trim() = "") Then m_dtt_archivo.Rows.Remove(l_dtr_fila)
+                If l_dtr_fila.ItemArray.All(Function(v) (v & "").ToString().Trim() = "") Then l_dtr_fila.Delete()
             Next
-            m_dtt_archivo.AcceptChanges()
         End Sub
 
         ''' <summary>

@@ -59,16 +59,16 @@ Namespace samm_logica
         End Function
 
         ''' <summary>
-        ''' Valida una lectura del horómetro en una fecha: "" si es válida, o la clave de res_mensajes
-        ''' fechaInvalida (sin fecha), horometroMenorAnterior (es menor que una lectura anterior o del
-        ''' mismo momento) u horometroMayorPosterior (es mayor que una lectura posterior).
+        ''' Valida una lectura del horómetro en una fecha: "" si es válida, o el texto del mensaje de
+        ''' res_mensajes fechaInvalida (sin fecha), horometroMenorAnterior (es menor que una lectura
+        ''' anterior o del mismo momento) u horometroMayorPosterior (es mayor que una lectura posterior).
         ''' </summary>
         Public Shared Function f_str_horometroValido(ByVal p_dbl_horometro As Double, ByVal p_int_idEquipo As Integer, ByVal p_dat_fecha As Date) As String
-            If p_dat_fecha <= #1/1/1900# Then Return "fechaInvalida"
+            If p_dat_fecha <= #1/1/1900# Then Return samcore.Aplicacion.f_str_textoRecurso("res_mensajes", "fechaInvalida")
             Dim l_dtt_lecturas As DataTable = f_dtt_lecturas(p_int_idEquipo, "")
             For Each l_dri_lectura As DataRow In l_dtt_lecturas.Rows
-                If CDate(l_dri_lectura("fecha_ff")) <= p_dat_fecha AndAlso CDbl(l_dri_lectura("horometro")) > p_dbl_horometro Then Return "horometroMenorAnterior"
-                If CDate(l_dri_lectura("fecha_ff")) > p_dat_fecha AndAlso CDbl(l_dri_lectura("horometro")) < p_dbl_horometro Then Return "horometroMayorPosterior"
+                If CDate(l_dri_lectura("fecha_ff")) <= p_dat_fecha AndAlso CDbl(l_dri_lectura("horometro")) > p_dbl_horometro Then Return samcore.Aplicacion.f_str_textoRecurso("res_mensajes", "horometroMenorAnterior")
+                If CDate(l_dri_lectura("fecha_ff")) > p_dat_fecha AndAlso CDbl(l_dri_lectura("horometro")) < p_dbl_horometro Then Return samcore.Aplicacion.f_str_textoRecurso("res_mensajes", "horometroMayorPosterior")
             Next
             Return ""
         End Function
