@@ -850,25 +850,21 @@ FROM cnt_contrato_tipoServicio t
 LEFT JOIN gen_tipoServicio gs ON gs.id = t.id_tipoServicio
 LEFT JOIN cat_listaPrecio lp ON lp.id = t.id_listaPrecio;
 
--- Las listas de tiempos de respuesta, pagos y repuestos del contrato no filtran active y su
--- eliminación solo desactiva: sus vistas muestran solo las filas vigentes.
 CREATE VIEW view_cnt_tiempoRespuesta AS
 SELECT t.*,
     IFNULL(pd.prioridadDocumento, '') AS doc_prioridadDocumento_prioridadDocumento,
     IFNULL(ep.estrategiaPrioridad, '') AS doc_estrategiaPrioridad_estrategiaPrioridad
 FROM cnt_tiempoRespuesta t
 LEFT JOIN doc_prioridadDocumento pd ON pd.id = t.id_prioridadDocumento
-LEFT JOIN doc_estrategiaPrioridad ep ON ep.id = t.id_estrategiaPrioridad
-WHERE t.active = 1;
+LEFT JOIN doc_estrategiaPrioridad ep ON ep.id = t.id_estrategiaPrioridad;
 
 CREATE VIEW view_cnt_pagosContrato AS
-SELECT t.* FROM cnt_pagosContrato t WHERE t.active = 1;
+SELECT t.* FROM cnt_pagosContrato t;
 
 CREATE VIEW view_cnt_contrato_catalogo AS
 SELECT t.*, IFNULL(c.catalogo, '') AS cat_catalogo_catalogo
 FROM cnt_contrato_catalogo t
-LEFT JOIN cat_catalogo c ON c.id = t.id_catalogo
-WHERE t.active = 1;
+LEFT JOIN cat_catalogo c ON c.id = t.id_catalogo;
 
 -- =====================================================================
 -- Funciones

@@ -70,6 +70,7 @@ Partial Class controles_cnt_inc_sucursales
             tbx = rw.FindControl("txt_servicio")
             cnti.a_dbl_precioServicio = tbx.Text
             tbx = rw.FindControl("txt_presupuesto")
+            cnti.a_dbl_presupuesto = tbx.Text
             cnti.f_strActualizar()
         Next
         ' Rebinding shows the stored values after saving.

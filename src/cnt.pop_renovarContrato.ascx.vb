@@ -44,11 +44,14 @@ Partial Class controles_cnt_pop_renovarContrato
             If str_mensaje = "" Then
                 cnt_contrato.a_dat_fechaFin_ff = fech
                 str_mensaje = cnt_contrato.f_strActualizar
-                ' The schedule adjustment flag is True only when the selected value is "0".
-                samm_logica.Contrato.s_ajustarCronogramaXContrato(cnt_contrato, rbl_ajustarManuales.SelectedValue = "0", ajustarFecha, f_str_empresaActual("cnt_contratoEquipo"), f_str_empresaActual("cat_catalogo.tempario"), f_str_empresaActual("equ_equipo"), f_str_licencia(True), f_int_usuarioActual)
-                str_mensaje = f_str_textoDesdeArchivoRecurso("res_mensajes", "actualizacionSatisfactoria")
-                ' Disabled after success so the same renewal is not sent twice.
-                bti_aceptar.Enabled = False
+                ' A failed update shows its error; the schedule is adjusted only after a save.
+                If str_mensaje = "" Then
+                    ' The schedule adjustment flag is True only when the selected value is "0".
+                    samm_logica.Contrato.s_ajustarCronogramaXContrato(cnt_contrato, rbl_ajustarManuales.SelectedValue = "0", ajustarFecha, f_str_empresaActual("cnt_contratoEquipo"), f_str_empresaActual("cat_catalogo.tempario"), f_str_empresaActual("equ_equipo"), f_str_licencia(True), f_int_usuarioActual)
+                    str_mensaje = f_str_textoDesdeArchivoRecurso("res_mensajes", "actualizacionSatisfactoria")
+                    ' Disabled after success so the same renewal is not sent twice.
+                    bti_aceptar.Enabled = False
+                End If
             End If
         Else
             str_mensaje = f_str_textoDesdeArchivoRecurso("res_mensajes", "fechaInvalida")

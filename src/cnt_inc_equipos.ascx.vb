@@ -58,10 +58,12 @@ Public Class controles_cnt_inc_equipos
 
         'enlaza el busqueda avanzada de sucursal a partir del tercero(cliente) de cada contrato
         dtt_contrato = cnt_contrato.f_dttcnt_contratos("id=" & a_int_idRegistro & "", "id", "id_tercero", f_str_empresaActual())
-        ' The last row of the contract query is used. With no row for this id, Rows(-1) raises an
-        ' exception.
-        dr_contrato = dtt_contrato.Rows(dtt_contrato.Rows.Count - 1)
-        int_proveedor = CInt(dr_contrato.Item("id_tercero"))
+        ' The last row of the contract query is used. With no row for this id (a contract not
+        ' saved yet), the client stays 0 and no branch is offered.
+        If dtt_contrato.Rows.Count > 0 Then
+            dr_contrato = dtt_contrato.Rows(dtt_contrato.Rows.Count - 1)
+            int_proveedor = CInt(dr_contrato.Item("id_tercero"))
+        End If
         CType(bus_sucursal, samm_controles.busquedaAvanzada).a_str_filtros = "id in (select id from ter_sucursal where id_tercero=" & int_proveedor & " and active=1)"
         bus_sucursal.s_enlazar()
 
@@ -148,6 +150,8 @@ Public Class controles_cnt_inc_equipos
         Next
 
         grd_equipo.DataSource = dtt_detalle
+        ' The rows change with each bind, so a selection from before would point at another row.
+        grd_equipo.SelectedIndex = -1
         grd_equipo.DataBind()
         ' This must run after DataBind, because it walks grd_equipo.Rows, which only exist once
         ' the grid is bound.

@@ -25,6 +25,7 @@ Partial Class controles_cnt_pop_contratoServicio
             s_enlazarRespuesta()
         Else
             Me.a_int_idRegistro = p_str
+            Me.a_int_idContrato_Servicio = 0
         End If
     End Sub
 

@@ -790,13 +790,15 @@ Partial Class controles_cnt_pop_detalleVisita
     '***************************************************************
     '
     Private Function s_agregarOTaVisita(ByRef p_obj_ot As samm_datos.doc_documento_ot, ByVal p_obj_visita As samm_datos.cnt_visitaFija) As String
-        ' With an OT, the visit is linked, its items are added and the host is notified, once per
-        ' visit. Without one, a visit that passes validation reports a save error; one that fails
+        ' With an OT, the visit is linked, its items are added and, without an error, the host is
+        ' notified, once per visit. Without one, a visit that passes validation reports a save error; one that fails
         ' reports the missing subtype, but only when no OT is linked.
         If Not p_obj_ot Is Nothing Then
             p_obj_visita.a_int_id_documento_ot = p_obj_ot.a_int_id
             p_obj_visita.f_strActualizar(Nothing)
             s_insertarItemsOT(p_obj_visita, p_obj_ot)
+            ' An error from the items stays on the label and stops the loop of visits.
+            If lbl_mensaje.Text <> "" Then Return lbl_mensaje.Text
             MyBase.OnAceptar(Me, New CommandEventArgs("corrimiento", True))
         Else
             If samm_logica.Contrato.f_bol_validarCrear_OT(p_obj_visita) Then

@@ -85,8 +85,8 @@ Partial Class controles_cnt_pop_temparios
                         row("ultimo") = "false"
                         row("esHora") = "true"
                     ElseIf motivoCambioPeriodo = "periodoDias" Then
-                        row("ultimo") = "false"
-                        row("esHora") = "true"
+                        row("ultimo") = "true"
+                        row("esHora") = "false"
                     End If
                 End If
                 ' Reset per row. A row is marked for projection only when its id is in the
@@ -137,7 +137,7 @@ Partial Class controles_cnt_pop_temparios
                                         row("fechaman") = fechaPuestaMarcha
                                     End If
                                 Else
-                                    Dim p_dtt_ot As DataTable = capadatos.samm_datos.doc_documento_ot.f_dttdoc_documento_otes("id_equipo = " + a_int_idEquipo.ToString + " and id in( select id_documento from [view_doc_documento_catalogo_tempario] )", "doc_Documento_ot_fechaCierre_ff desc", "Top 1 doc_Documento_ot_fechaCierre_ff ", f_str_empresaActual())
+                                    Dim p_dtt_ot As DataTable = capadatos.samm_datos.doc_documento_ot.f_dttdoc_documento_otes("active = 1 and id_equipo = " + a_int_idEquipo.ToString + " and id in( select id_documento from [view_doc_documento_catalogo_tempario] )", "doc_Documento_ot_fechaCierre_ff desc", "Top 1 doc_Documento_ot_fechaCierre_ff ", f_str_empresaActual())
                                     If p_dtt_ot.Rows.Count > 0 Then
                                         Dim fechaUltimoManteniminetoCalculada As Date = CDate(p_dtt_ot.Rows(0)("doc_Documento_ot_fechaCierre_ff"))
                                         ' Back-dates from the contract when the last order is too
@@ -247,7 +247,10 @@ Partial Class controles_cnt_pop_temparios
         Dim obj_equipo As New capadatos.samm_datos.equ_equipo(a_int_idEquipo, f_int_usuarioActual())
         ' The hour meter is stored only after validation passes.
         obj_equipo.a_dbl_horometroActual = p_dbl_horometro
-        obj_equipo.f_strActualizar(Nothing)
+        str = obj_equipo.f_strActualizar(Nothing)
+        If Not str = "" Then
+            Return str
+        End If
         ' Requires at least one work order subtype and uses the first returned.
         Dim p_dtt As DataTable = capadatos.samm_datos.doc_subtipoDocumento.f_dttdoc_subtipoDocumentos("id_tipodocumento = " & capadatos.samm_datos.doc_subtipoDocumento.SubtipoDocumento.TipoDocumentoOT, "", "top 1 id, prefijo", f_str_empresaActual)
         Dim obj_ot As New capadatos.samm_datos.doc_documento_ot(f_int_usuarioActual)

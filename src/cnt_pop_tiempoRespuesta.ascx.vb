@@ -29,6 +29,7 @@ Partial Class controles_cnt_pop_tiempoRespuesta
         Else
             'Operacion para adicionar una respuesta
             a_int_idRegistro = CInt(p_str)
+            a_int_idTiempoRespuesta = 0
 
         End If
     End Sub

@@ -70,11 +70,10 @@ Partial Class controles_cnt_inc_configuracion
                     Me.bus_subtipoDocumento.ValorSeleccionado = CInt(l_str_preferencia)
                 End If
             End If
-
-            ' Page_Load already bound the subcontrols with the previous id, so they are rebuilt
-            ' here with the contract just loaded.
-            Call s_inicializarControles()
         End If
+        ' Page_Load already bound the subcontrols with the previous id, so they are rebuilt
+        ' here with the id just selected, 0 included.
+        Call s_inicializarControles()
     End Sub
 
     Protected Sub bti_aceptar_Click(sender As Object, e As System.Web.UI.ImageClickEventArgs) Handles bti_aceptar.Click

@@ -38,7 +38,7 @@ Partial Class controles_cnt_inc_pagos
     End Sub
 
     Private Sub s_cargarGrilla()
-        Dim l_dttPagos As DataTable = cnt_pagosContrato.f_dttcnt_pagosContratos("id_contrato=" & a_int_idRegistro, "fecha_ff", "id,pagoscontrato,valor,fecha_ff", web.f_str_empresaActual("cnt_pagosaContrato"))
+        Dim l_dttPagos As DataTable = cnt_pagosContrato.f_dttcnt_pagosContratos("active=1 and id_contrato=" & a_int_idRegistro, "fecha_ff", "id,pagoscontrato,valor,fecha_ff", web.f_str_empresaActual("cnt_pagosaContrato"))
         gri_pagos.s_enlazar(l_dttPagos, False)
     End Sub
 

@@ -46,9 +46,9 @@ Partial Class controles_cnt_inc_repuestos
     Private Sub s_cargarGrilla()
         Dim dtt_tabla As DataTable
 
-        ' Only rows of the current contract are read. The column list fixes which fields the
-        ' grid table carries, with id first.
-        dtt_tabla = samm_datos.cnt_contrato_catalogo.f_dttcnt_contrato_catalogos("id_contrato=" & a_int_idRegistro, "", "id,cat_catalogo_catalogo,incluida,consumida,saldo,precioventa,notas", samm_web.web.f_str_empresaActual("cnt_contrato"))
+        ' Only active rows of the current contract are read, so a deleted entry leaves the list.
+        ' The column list fixes which fields the grid table carries, with id first.
+        dtt_tabla = samm_datos.cnt_contrato_catalogo.f_dttcnt_contrato_catalogos("active=1 and id_contrato=" & a_int_idRegistro, "", "id,cat_catalogo_catalogo,incluida,consumida,saldo,precioventa,notas", samm_web.web.f_str_empresaActual("cnt_contrato"))
         gri_repuestos.s_enlazar(dtt_tabla, False)
     End Sub
 

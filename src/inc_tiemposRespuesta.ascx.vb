@@ -45,7 +45,7 @@ Partial Class controles_cnt_inc_tiemposRespuesta
     Private Sub s_cargarGrilla()
         Dim dtt_tabla As DataTable
 
-        dtt_tabla = samm_datos.cnt_tiempoRespuesta.f_dttcnt_tiempoRespuestas("id_contrato=" & a_int_idRegistro, "", "id,doc_prioridadDocumento_prioridadDocumento,tiempolimite,doc_estrategiaPrioridad_estrategiaPrioridad", samm_web.web.f_str_empresaActual("cnt_tiempoRespuesta"))
+        dtt_tabla = samm_datos.cnt_tiempoRespuesta.f_dttcnt_tiempoRespuestas("active=1 and id_contrato=" & a_int_idRegistro, "", "id,doc_prioridadDocumento_prioridadDocumento,tiempolimite,doc_estrategiaPrioridad_estrategiaPrioridad", samm_web.web.f_str_empresaActual("cnt_tiempoRespuesta"))
         gri_repuestos.s_enlazar(dtt_tabla, False)
     End Sub
 

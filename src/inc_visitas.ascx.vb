@@ -275,13 +275,13 @@ Partial Class controles_cnt_inc_visitas
                 p_hpl_doc.Target = "_blank"
                 p_hpl_doc.NavigateUrl = "../../forms/doc/doc_documento_ot.aspx?id=" & CType(e.Row.DataItem, DataRowView)("id_ot")
             End If
-            ' This runs for each data row. After a rebind, delete is re-enabled only when the
-            ' remembered visit is manual.
+            ' This runs for each data row. After a rebind, delete is re-enabled only as on
+            ' selection: a manual visit without a work order, and the role's delete permission.
             If a_int_idVisita > 0 Then
 
                 Dim obj_cnt_visita As New cnt_visitaFija(a_int_idVisita, f_int_usuarioActual)
-                If obj_cnt_visita.a_int_id_contratoDetalleVisita = 0 Then
-                    bti_eliminar.Enabled = True
+                If obj_cnt_visita.a_int_id_contratoDetalleVisita = 0 And obj_cnt_visita.a_int_id_documento_ot = 0 Then
+                    bti_eliminar.Enabled = f_bol_permisoCronograma(f_str_rolActual, "cnt_visitafija", "eliminar")
                 Else
                     bti_eliminar.Enabled = False
                 End If

@@ -216,7 +216,8 @@ Partial Class controles_cnt_inc_informacionEquipos
             End If
         Next
 
-        l_dtt_info.DefaultView.RowFilter = "temparios=0 and id_temparios=''"
+        ' An equipment without templates holds "id|", with nothing after the bar.
+        l_dtt_info.DefaultView.RowFilter = "temparios=0 and id_temparios like '%|'"
         If l_dtt_info.DefaultView.ToTable.Rows.Count > 0 Then
             lbl_mensaje.Text = web.f_str_textoDesdeArchivoRecurso("res_mensajes", "equiposContratoSinTempario")
             ' Generation is switched off while this message is shown.
@@ -465,7 +466,7 @@ Partial Class controles_cnt_inc_informacionEquipos
                             If l_dtt_contrato.Rows.Count > 0 Then
                                 For Each l_dri_fecha As DataRow In l_dtt_contrato.Rows
                                     l_dat_ultimo = CDate(l_dri_fecha("fecha_ff"))
-                                    l_int_id_equipo = CInt(l_dri_fecha("id_contrato"))
+                                    l_int_id_equipo = CInt(l_dri_fila("id_equipo"))
                                 Next
                             End If
 
@@ -503,7 +504,7 @@ Partial Class controles_cnt_inc_informacionEquipos
                                 End If
 
                             Else
-                                Dim l_dtt_fechas As DataTable = doc_documento_ot.f_dttdoc_documento_otes("id_equipo = " & l_dri_fila("id_equipo") & " and id in( select id_documento from [view_doc_documento_catalogo_tempario] )", "doc_Documento_ot_fechaCierre_ff desc", "Top 1 doc_Documento_ot_fechaCierre_ff ", web.f_str_empresaActual)
+                                Dim l_dtt_fechas As DataTable = doc_documento_ot.f_dttdoc_documento_otes("active = 1 and id_equipo = " & l_dri_fila("id_equipo") & " and id in( select id_documento from [view_doc_documento_catalogo_tempario] )", "doc_Documento_ot_fechaCierre_ff desc", "Top 1 doc_Documento_ot_fechaCierre_ff ", web.f_str_empresaActual)
                                 If l_dtt_fechas.Rows.Count > 0 Then
                                     ' If the last closed work order plus one period falls after
                                     ' the contract visit date, the work order date is used.

@@ -36,6 +36,7 @@ Partial Class controles_cnt_pop_contratoPagos
             s_enlazarPago(a_int_idPagoContrato)
         Else
             a_int_idRegistro = p_str
+            a_int_idPagoContrato = 0
         End If
     End Sub
 

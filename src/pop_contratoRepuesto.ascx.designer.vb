@@ -166,6 +166,15 @@ Partial Public Class controles_cnt_pop_contratoRepuesto
     Protected WithEvents vlsFormulario As Global.System.Web.UI.WebControls.ValidationSummary
 
     '''<summary>
+    '''Control lbl_mensaje.
+    '''</summary>
+    '''<remarks>
+    '''Campo generado automáticamente.
+    '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
+    '''</remarks>
+    Protected WithEvents lbl_mensaje As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
     '''Propiedad Profile.
     '''</summary>
     '''<remarks>

@@ -39,6 +39,7 @@ Partial Class controles_cnt_pop_contratoRepuesto
             s_enlazarRepuesto()
         Else
             a_int_idRegistro = CInt(p_str)
+            a_int_idContrato_Repuesto = 0
         End If
 
     End Sub
@@ -78,10 +79,16 @@ Partial Class controles_cnt_pop_contratoRepuesto
         rep.a_int_id_contrato = a_int_idRegistro
         ' An id of 0 means the popup was opened without an entry id, so the record is
         ' inserted.
+        Dim l_str_error As String
         If a_int_idContrato_Repuesto = 0 Then
-            rep.f_strInsertar(samm_web.web.f_str_licencia(True), samm_web.web.f_str_empresaActual("cnt_contrato"), Nothing)
+            l_str_error = rep.f_strInsertar(samm_web.web.f_str_licencia(True), samm_web.web.f_str_empresaActual("cnt_contrato"), Nothing)
         Else
-            rep.f_strActualizar(Nothing)
+            l_str_error = rep.f_strActualizar(Nothing)
+        End If
+        ' A failed save keeps the popup open with its error.
+        If l_str_error <> "" Then
+            lbl_mensaje.Text = Resources.res_mensajes.errorGuardar & ": " & l_str_error
+            Exit Sub
         End If
 
 

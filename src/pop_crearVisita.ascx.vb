@@ -70,6 +70,8 @@ Partial Class controles_cnt_pop_crearVisita
 
                 lbl_ajustarManuales.Attributes("style") = "display:"
                 rbl_ajustarManuales.Attributes("style") = "display:"
+                ' One of the two options must be chosen.
+                rfv_ajustarManuales.Enabled = True
                 ' The client script shows the hour-meter table or the date table, whichever option
                 ' is checked.
                 rbl_ajustarManuales.Attributes("onclick") &= "javascript:validar_proyeccion(document.getElementById('" & rbl_ajustarManuales.ClientID & "_0').checked,document.getElementById('" & tblhorometro.ClientID & "'));"
@@ -117,6 +119,11 @@ Partial Class controles_cnt_pop_crearVisita
                 ' The hour-meter path needs a catalog with an hour meter and option "0". Every
                 ' other case, including no option chosen, uses the date path.
                 If l_cat.a_bol_manejaHorometro And rbl_ajustarManuales.SelectedValue = "0" Then
+                    ' Without a number in the hour-meter box the save stops with a message.
+                    If Not IsNumeric(txt_horometro.Text) Then
+                        lbl_mensaje.Text = Resources.res_mensajes.camposObligatorios & ": " & web.f_str_textoDesdeArchivoRecurso("res_campoGrilla", "cnt_visitafija_horometro")
+                        Exit Sub
+                    End If
                     l_cntV.a_dbl_horometro = CDbl(txt_horometro.Text)
                     ' A zero average would divide by zero, so the save stops with a message.
                     If l_cntE.a_dbl_promedio > 0 Then

@@ -36,6 +36,14 @@ Public Class PruebasAfiliacion
     End Function
 
     ''' <summary>
+    ''' OT (vigente o eliminada) del equipo del contrato dado, con el tempario 1, cerrada en la fecha dada.
+    ''' </summary>
+    Private Shared Sub s_ot(ByVal p_int_idContratoEquipo As Integer, ByVal p_dat_cierre As Date, ByVal p_bol_activa As Boolean)
+        Dim l_int_ot As Integer = CInt(tablas.f_lng_ejecutar("INSERT INTO [doc_documento.ot] (eid, active, fechaCierre_ff, id_equipo) SELECT '1', @p0, @p1, id_equipo FROM cnt_contratoEquipo WHERE id = @p2", p_bol_activa, p_dat_cierre, p_int_idContratoEquipo))
+        tablas.f_lng_ejecutar("INSERT INTO [doc_documento_catalogo.tempario] (eid, id_documento, [id_catalogo.tempario]) VALUES ('1', @p0, 1)", l_int_ot)
+    End Sub
+
+    ''' <summary>
     ''' Formulario del contrato con el control dado abierto en su popup.
     ''' </summary>
     Private Shared Function f_frm_popup(ByVal p_int_idContrato As Integer, ByVal p_str_control As String, ByVal p_str_parametro As String) As Formulario
@@ -120,6 +128,40 @@ Public Class PruebasAfiliacion
         l_frm.s_marcar("ctl03$chb_proyectar", Nothing)
         l_frm.s_pulsar("ctl_componente$bti_aceptar")
         Assert.Contains(">2</a>", l_frm.a_str_html)
+    End Sub
+
+    <Fact>
+    Public Sub J15UltimoTrabajoDelEquipoYAvisoDeEquipoSinTemparios()
+        ' Sin fecha de la afiliación, el tempario 1 (cada 30 días) parte de la última OT vigente del
+        ' equipo (05/12/2026), no de su puesta en marcha.
+        Dim l_int_ids As Integer() = f_int_nuevaAfiliacion(True, 7)
+        s_ot(l_int_ids(2), #12/5/2026#, True)
+        Dim l_frm As New Formulario("forms/cnt/cnt_afiliacion.aspx?id=" & l_int_ids(0))
+        l_frm.s_pulsar("bti_generar")
+        Assert.Equal(#1/4/2027#, CDate(Datos.f_obj_valor("SELECT MIN(fecha_ff) FROM cnt_visitaFija WHERE id_contratoEquipo = @p0 AND [id_catalogo.tempario] = 1", l_int_ids(2))))
+
+        ' Un equipo de un modelo sin temparios: el aviso, y generar queda deshabilitado.
+        Dim l_int_modelo As Integer = CInt(tablas.f_lng_ejecutar("INSERT INTO [cat_catalogo.equipo] (eid, [catalogo.equipo]) VALUES ('1', 'Modelo sin temparios')"))
+        l_frm = New Formulario("forms/cnt/cnt_afiliacion.aspx?id=" & f_int_nuevaAfiliacion(True, l_int_modelo)(0))
+        Assert.Contains(samm_web.web.f_str_textoDesdeArchivoRecurso("res_mensajes", "equiposContratoSinTempario"), l_frm.a_str_html)
+        Assert.Contains("disabled", Regex.Match(l_frm.a_str_html, "<input[^>]*id=""[^""]*bti_generar""[^>]*>").Value)
+    End Sub
+
+    <Fact>
+    Public Sub J14UltimoMantenimientoDeUnTemparioQueRigePorDias()
+        ' Tempario de 10 días o 1000 horas en un modelo con horómetro: sin promedio rigen los días.
+        Dim l_int_tempario As Integer = CInt(tablas.f_lng_ejecutar("INSERT INTO [cat_catalogo.tempario] (eid, [catalogo.tempario], periodoDias, periodoHoras, esCiclico, proyectar) VALUES ('1', 'Días u horas', 10, 1000, 1, 1)"))
+        Dim l_int_modelo As Integer = CInt(tablas.f_lng_ejecutar("INSERT INTO [cat_catalogo.equipo] (eid, [catalogo.equipo], manejaHorometro) VALUES ('1', 'Modelo con horómetro', 1)"))
+        tablas.f_lng_ejecutar("INSERT INTO [cat_catalogo.equipo_catalogo.tempario] (eid, [id_catalogo.equipo], [id_catalogo.tempario]) VALUES ('1', @p0, @p1)", l_int_modelo, l_int_tempario)
+        Dim l_int_ids As Integer() = f_int_nuevaAfiliacion(True, l_int_modelo)
+        tablas.f_lng_ejecutar("UPDATE cnt_contratoDetalleVisita SET fecha_ff = '2026-12-01' WHERE id = @p0", l_int_ids(0))
+        ' La OT eliminada, más reciente, no cuenta como último mantenimiento.
+        s_ot(l_int_ids(2), #11/25/2026#, True)
+        s_ot(l_int_ids(2), #11/29/2026#, False)
+        Dim l_frm As New Formulario("forms/cnt/cnt_afiliacion.aspx?id=" & l_int_ids(0))
+        l_frm.s_postback("ctl02$lnk_temparios", "")
+        ' La fila es de días: su fecha es la del último mantenimiento.
+        Assert.Equal("25/11/2026", l_frm.f_str_campo("grd_tempario$ctl02$fec_ultimo$txt_fecha"))
     End Sub
 
     <Fact>

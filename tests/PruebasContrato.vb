@@ -106,6 +106,10 @@ Public Class PruebasContrato
         Assert.Equal("$1.500.000,50", l_frm.f_str_campo("txt_valor"))
         l_frm.s_pulsar("ctl_componente$bti_aceptar")
         Assert.Equal(1500000.5, CDbl(Datos.f_obj_valor("SELECT valor FROM cnt_pagosContrato WHERE id_contrato = @p0", l_int_contrato)))
+        ' Eliminar lo desactiva y sale de la lista.
+        l_frm.s_postback("inc_pagos$gri_pagos$grd_datos", "Select$0")
+        l_frm.s_pulsar("inc_pagos$bti_eliminar")
+        Assert.DoesNotContain("Select$0", f_str_grilla(l_frm, "inc_pagos_gri_pagos"))
     End Sub
 
     <Fact>
@@ -125,20 +129,26 @@ Public Class PruebasContrato
         l_frm.s_pulsar("inc_repuestos$bti_actualizar")
         Assert.Contains("<td>10</td><td>2,5</td><td>7,5</td><td>72000</td><td>Correas</td>", f_str_grilla(l_frm, "inc_repuestos_gri_repuestos"))
         Assert.Equal(7.5, CDbl(Datos.f_obj_valor("SELECT saldo FROM cnt_contrato_catalogo WHERE id_contrato = @p0", l_int_contrato)))
+        ' Eliminar lo desactiva y sale de la lista.
+        l_frm.s_postback("inc_repuestos$gri_repuestos$grd_datos", "Select$0")
+        l_frm.s_pulsar("inc_repuestos$bti_eliminar")
+        Assert.DoesNotContain("Select$0", f_str_grilla(l_frm, "inc_repuestos_gri_repuestos"))
     End Sub
 
     <Fact>
-    Public Sub SucursalGuardaLosPreciosEditadosEnLaGrilla()
+    Public Sub SucursalGuardaLosPreciosYElPresupuestoEditadosEnLaGrilla()
         Dim l_int_contrato As Integer = f_int_contrato()
         Dim l_int_sucursal As Integer = CInt(tablas.f_lng_ejecutar("INSERT INTO cnt_contrato_sucursal (eid, id_contrato, id_sucursal, precioVisita, precioServicio, presupuesto) VALUES ('1', @p0, 4, 100, 200, 3000)", l_int_contrato))
         Dim l_frm As Formulario = f_frm_abrir(l_int_contrato)
         Assert.Contains(">" & samm_web.web.f_str_textoDesdeArchivoRecurso("res_campoGrilla", "cnt_contrato_sucursal_presupuesto") & "</th>", l_frm.a_str_html)
         Assert.Contains("<td OnClick=""javascript:__doPostBack(&#39;inc_sucursales$grd_sucursal&#39;,&#39;Select$0&#39;)"">Servicios T&#233;cnicos del Norte Ltda.</td><td>0</td>", l_frm.a_str_html)
         l_frm.s_fijar("grd_sucursal$ctl02$txt_visita", "150,5")
+        l_frm.s_fijar("grd_sucursal$ctl02$txt_presupuesto", "4500,5")
         l_frm.s_pulsar("inc_sucursales$bti_aceptar")
         Dim l_obj_sucursal As New cnt_contrato_sucursal(l_int_sucursal, 1)
         Assert.Equal(150.5, l_obj_sucursal.a_dbl_precioVisita)
         Assert.Equal(200.0, l_obj_sucursal.a_dbl_precioServicio)
+        Assert.Equal(4500.5, l_obj_sucursal.a_dbl_presupuesto)
     End Sub
 
 End Class

@@ -99,7 +99,7 @@ Public Class PruebasVisitas
     Public Sub J7_FiltraPorZonaConSubzonasGuardaPrecioYQuitaEquipo()
         Dim l_int_contrato As Integer = f_int_contrato()
         Dim l_int_medellin As Integer() = f_int_equipo(l_int_contrato, 7, 3, 0)
-        Dim l_int_barranquilla As Integer = f_int_equipo(l_int_contrato, 7, 5, 0)(0)
+        Dim l_int_barranquilla As Integer() = f_int_equipo(l_int_contrato, 7, 5, 0)
         Dim l_int_visita As Integer = f_int_visita(l_int_medellin(1), Date.Today.AddDays(5))
         Dim l_frm As New Formulario("forms/cnt/cnt_contrato.aspx?id=" & l_int_contrato)
         ' Región Andina (01) trae también Medellín (0102), no Barranquilla (0303).
@@ -107,7 +107,7 @@ Public Class PruebasVisitas
         l_frm.s_pulsar("inc_equipos$bti_busqueda")
         Dim l_str_grilla As String = f_str_tabla(l_frm, "inc_equipos_grd_equipo")
         Assert.Contains("SV-" & l_int_medellin(0), l_str_grilla)
-        Assert.DoesNotContain("SV-" & l_int_barranquilla, l_str_grilla)
+        Assert.DoesNotContain("SV-" & l_int_barranquilla(0), l_str_grilla)
         Assert.Contains("   1</a>", l_str_grilla)
         l_frm.s_fijar("grd_equipo$ctl02$txt_visita", "2500,5")
         l_frm.s_pulsar("inc_equipos$bti_aceptar")
@@ -117,6 +117,11 @@ Public Class PruebasVisitas
         Assert.DoesNotContain("SV-" & l_int_medellin(0), f_str_tabla(l_frm, "inc_equipos_grd_equipo"))
         Assert.False(f_bol_activo("cnt_contratoEquipo", l_int_medellin(1)))
         Assert.False(f_bol_activo("cnt_visitaFija", l_int_visita))
+        ' La lista cambió: eliminar otra vez no quita nada sin elegir de nuevo una fila.
+        l_frm.s_pulsar("inc_equipos$bti_eliminar")
+        Assert.True(f_bol_activo("cnt_contratoEquipo", l_int_barranquilla(1)))
+        ' Un contrato sin guardar (id 0) también se muestra.
+        Assert.Contains("Contrato 0 ", Sitio.f_str_obtener("forms/cnt/cnt_contrato.aspx?id=0"))
     End Sub
 
     <Fact>
@@ -144,13 +149,16 @@ Public Class PruebasVisitas
         l_frm.s_postback("inc_visitas$grd_visitas", "Select$1")
         Assert.True(f_bol_habilitado(l_frm, "inc_visitas_bti_editar"))
         Assert.False(f_bol_habilitado(l_frm, "inc_visitas_bti_eliminar"))
+        ' Al refrescar, la visita recordada con OT sigue sin poder eliminarse.
+        l_frm.s_pulsar("inc_visitas$bti_aceptar")
+        Assert.False(f_bol_habilitado(l_frm, "inc_visitas_bti_eliminar"))
     End Sub
 
     ''' <summary>
     ''' Abre J9 desde J8 (visitas desde el 01/11/2026) y elige el equipo y el tempario.
     ''' </summary>
-    Private Shared Function f_frm_nuevaVisita(ByVal p_int_idContrato As Integer, ByVal p_int_idEquipo As Integer, ByVal p_int_idTempario As Integer) As Formulario
-        Dim l_frm As New Formulario("forms/cnt/cnt_contrato.aspx?id=" & p_int_idContrato)
+    Private Shared Function f_frm_nuevaVisita(ByVal p_int_idContrato As Integer, ByVal p_int_idEquipo As Integer, ByVal p_int_idTempario As Integer, Optional ByVal p_str_navegador As String = Nothing) As Formulario
+        Dim l_frm As New Formulario("forms/cnt/cnt_contrato.aspx?id=" & p_int_idContrato, p_str_navegador)
         l_frm.s_fijar("fec_fecha_ff$txt_fecha", "01/11/2026")
         l_frm.s_pulsar("inc_visitas$bti_nuevo")
         l_frm.s_fijar("ctl_componente$bus_equipo$ddl_valor", CStr(p_int_idEquipo))
@@ -163,9 +171,15 @@ Public Class PruebasVisitas
     Public Sub J9_CreaVisitaPorHorometroYPorFecha()
         Dim l_int_contrato As Integer = f_int_contrato()
         Dim l_int_ids As Integer() = f_int_equipo(l_int_contrato, 6, 2, 8)
-        ' Por horómetro: 1080 h con 1000 h el 01/11/2026 y 8 h por día son 10 días después.
-        Dim l_frm As Formulario = f_frm_nuevaVisita(l_int_contrato, l_int_ids(0), 3)
+        ' Pedida por un navegador: elegir horómetro o fecha es obligatorio en el cliente.
+        Dim l_frm As Formulario = f_frm_nuevaVisita(l_int_contrato, l_int_ids(0), 3, "Mozilla/5.0 (X11; Linux x86_64) AppleWebKit/537.36 (KHTML, like Gecko) Chrome/120.0 Safari/537.36")
+        Assert.Contains("rfv_ajustarManuales.errormessage", l_frm.a_str_html)
+        Assert.DoesNotContain("rfv_ajustarManuales.enabled", l_frm.a_str_html)
+        ' Por horómetro sin horómetro: el aviso y el popup sigue abierto.
         l_frm.s_marcar("ctl_componente$rbl_ajustarManuales", "0")
+        l_frm.s_pulsar("ctl_componente$bti_guardar")
+        Assert.Contains(Resources.res_mensajes.camposObligatorios & ": Horómetro", l_frm.a_str_html)
+        ' Por horómetro: 1080 h con 1000 h el 01/11/2026 y 8 h por día son 10 días después.
         l_frm.s_fijar("ctl_componente$txt_horometro", "1080")
         l_frm.s_pulsar("ctl_componente$bti_guardar")
         Assert.DoesNotContain("ctl_componente", l_frm.a_str_html)

@@ -19,6 +19,11 @@ Namespace capadatos.samm_datos
         Public Property a_dbl_precioServicio As Double
 
         ''' <summary>
+        ''' Columna presupuesto.
+        ''' </summary>
+        Public Property a_dbl_presupuesto As Double
+
+        ''' <summary>
         ''' Registro nuevo y vacío.
         ''' </summary>
         Public Sub New(ByVal p_int_idUsuario As Integer)

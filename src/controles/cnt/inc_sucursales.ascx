@@ -1,7 +1,7 @@
 <%@ Control Language="VB" AutoEventWireup="false" Inherits="samm_componentes.controles_cnt_inc_sucursales" %>
 <%@ Register TagPrefix="ctl" Namespace="controles" Assembly="aplicacion" %>
 <%-- Sucursales del contrato. El código indexa las celdas 2 a 4 (clic selecciona la fila) y pone el
-     encabezado de la 8 (presupuesto); los precios de visita y servicio se guardan con bti_aceptar. --%>
+     encabezado de la 8 (presupuesto); los precios de visita y servicio y el presupuesto se guardan con bti_aceptar. --%>
 <asp:GridView ID="grd_sucursal" runat="server" AutoGenerateColumns="false" CssClass="grilla" SelectedRowStyle-CssClass="seleccionada">
     <Columns>
         <asp:CommandField ShowSelectButton="true" SelectText="&raquo;" />
@@ -19,7 +19,7 @@
             <ItemTemplate><asp:TextBox ID="txt_servicio" runat="server" Text='<%# Eval("servicio") %>' /><asp:RequiredFieldValidator ID="rfv_servicio" runat="server" ControlToValidate="txt_servicio" ErrorMessage="Precio servicio" Text="*" ValidationGroup="sucursales" /></ItemTemplate>
         </asp:TemplateField>
         <asp:TemplateField HeaderText="Presupuesto">
-            <ItemTemplate><asp:TextBox ID="txt_presupuesto" runat="server" ReadOnly="true" Text='<%# Eval("presupuesto", "{0:N0}") %>' /></ItemTemplate>
+            <ItemTemplate><asp:TextBox ID="txt_presupuesto" runat="server" Text='<%# Eval("presupuesto") %>' /><asp:RequiredFieldValidator ID="rfv_presupuesto" runat="server" ControlToValidate="txt_presupuesto" ErrorMessage="Presupuesto" Text="*" ValidationGroup="sucursales" /></ItemTemplate>
         </asp:TemplateField>
     </Columns>
 </asp:GridView>

@@ -42,3 +42,4 @@
 </table>
 <ctl:BotonImagen ID="bti_guardar" runat="server" ImageUrl="~/imagenes/guardar.png" AlternateText="Guardar" ToolTip="Guardar" ValidationGroup="contratoRepuesto" />
 <asp:ValidationSummary ID="vlsFormulario" runat="server" ValidationGroup="contratoRepuesto" />
+<asp:Label ID="lbl_mensaje" runat="server" CssClass="lbl_mensaje" />
