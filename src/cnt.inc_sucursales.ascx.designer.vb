@@ -32,6 +32,15 @@ Partial Public Class controles_cnt_inc_sucursales
     Protected WithEvents vls As Global.System.Web.UI.WebControls.ValidationSummary
 
     '''<summary>
+    '''lbl_mensaje control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents lbl_mensaje As Global.System.Web.UI.WebControls.Label
+
+    '''<summary>
     '''Profile property.
     '''</summary>
     Protected ReadOnly Property Profile() As System.Web.Profile.DefaultProfile

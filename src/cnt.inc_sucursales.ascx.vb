@@ -58,6 +58,7 @@ Partial Class controles_cnt_inc_sucursales
         Dim idUsuario As Integer = f_int_usuarioActual()
         Dim idc As Label
         Dim tbx As TextBox
+        Dim l_str_error As String = ""
         For Each rw As GridViewRow In grd_sucursal.Rows
             idc = rw.FindControl("lbl_id")
             ' Each row reloads its record by the id held in lbl_id, so only the edited prices
@@ -71,10 +72,11 @@ Partial Class controles_cnt_inc_sucursales
             cnti.a_dbl_precioServicio = tbx.Text
             tbx = rw.FindControl("txt_presupuesto")
             cnti.a_dbl_presupuesto = tbx.Text
-            cnti.f_strActualizar()
+            l_str_error &= cnti.f_strActualizar()
         Next
-        ' Rebinding shows the stored values after saving.
+        ' Rebinding shows the stored values after saving; a failed row shows its error.
         s_enlazar(a_int_idRegistro)
+        If l_str_error <> "" Then lbl_mensaje.Text = Resources.res_mensajes.errorGuardar & ": " & l_str_error
     End Sub
 
     Protected Sub grd_sucursal_RowDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.GridViewRowEventArgs) Handles grd_sucursal.RowDataBound

@@ -353,6 +353,8 @@ Partial Class controles_cnt_pop_detalleVisita
         ' was drawn.
         Dim l_obj_visita As New samm_datos.cnt_visitaFija(a_int_idRegistro, web.f_int_usuarioActual)
         If l_obj_visita.a_int_id_documento_ot = 0 Then
+            ' Errors of the other visits are kept and shown with the result of this one.
+            Dim l_str_errores As String = ""
             l_obj_visita.a_str_visitaFija = txt_visitafija.Text
             If Not l_obj_visita.a_bol_esPorTrabajo Then
                 ' When checked, only this visit's template changes. When unchecked, every visit of
@@ -367,12 +369,12 @@ Partial Class controles_cnt_pop_detalleVisita
                         l_obj_visitaUnica = New samm_datos.cnt_visitaFija(CInt(l_drw_visita.Item("id")), web.f_int_usuarioActual)
                         l_obj_visitaUnica.a_str_visitaFija = txt_visitafija.Text
                         l_obj_visitaUnica.a_int_id_catalogo_tempario = bus_tempario.ValorSeleccionado
-                        lbl_mensajeEditarVisita.Text = l_obj_visitaUnica.f_strActualizar(Nothing)
+                        l_str_errores &= l_obj_visitaUnica.f_strActualizar(Nothing)
                     Next
                     l_obj_visita.a_int_id_catalogo_tempario = bus_tempario.ValorSeleccionado
                 End If
             End If
-            lbl_mensajeEditarVisita.Text = l_obj_visita.f_strActualizar(Nothing)
+            lbl_mensajeEditarVisita.Text = l_str_errores & l_obj_visita.f_strActualizar(Nothing)
             ' An empty result from the update means success, so the success message is shown
             ' instead.
             If lbl_mensajeEditarVisita.Text = "" Then
@@ -531,6 +533,7 @@ Partial Class controles_cnt_pop_detalleVisita
         Dim l_obj_catalogo As samm_datos.cnt_visitaFija_catalogo
         Dim l_lbl_id As Label
         Dim l_txt_valor As TextBox
+        Dim l_str_errores As String = ""
         ' Every row is saved, changed or not. The text converts to Double using the current
         ' culture, and a blank or non-numeric value throws.
         For Each l_gvr_fila As GridViewRow In grd_catalogo.Rows
@@ -540,9 +543,10 @@ Partial Class controles_cnt_pop_detalleVisita
             l_obj_catalogo.a_dbl_cantidad = l_txt_valor.Text
             l_txt_valor = CType(l_gvr_fila.FindControl("txt_precio"), TextBox)
             l_obj_catalogo.a_dbl_precio = l_txt_valor.Text
-            l_obj_catalogo.f_strActualizar(Nothing)
+            l_str_errores &= l_obj_catalogo.f_strActualizar(Nothing)
         Next
-        lbl_mensajeEditarVisita.Text = ""
+        ' The label shows the errors of the updates, empty when every row saved.
+        lbl_mensajeEditarVisita.Text = l_str_errores
     End Sub
     '***************************************************************
     '* Descripcion: Mostrar el control para crear una OT asociada a la pantalla
@@ -737,9 +741,12 @@ Partial Class controles_cnt_pop_detalleVisita
             Dim l_str_mensaje As String
             l_str_mensaje = samm_logica.Contrato.f_str_aprobarDocumentoOT(New samm_datos.doc_documento(l_obj_ot.a_int_id, web.f_int_usuarioActual), l_obj_ot.a_int_id_estadoTipoDocumento, web.f_int_usuarioActual, web.f_str_empresaActual)
             ' The OT is reloaded only after a successful approval, so later steps use its approved
-            ' state.
+            ' state. A failed approval is shown, and no visit is added to the unapproved OT.
             If l_str_mensaje = "" Then
                 l_obj_ot = New samm_datos.doc_documento_ot(l_obj_ot.a_int_id, web.f_int_usuarioActual)
+            Else
+                lbl_mensaje.Text = l_str_mensaje
+                Exit Sub
             End If
         End If
         ' Every visit in the list is linked to the same OT and gets its items. The loop stops at

@@ -50,6 +50,15 @@ Partial Public Class controles_cnt_inc_pagos
     Protected WithEvents gri_pagos As Global.samm_controles.controles_grilla
     
     '''<summary>
+    '''lbl_mensaje control.
+    '''</summary>
+    '''<remarks>
+    '''Auto-generated field.
+    '''To modify move field declaration from designer file to code-behind file.
+    '''</remarks>
+    Protected WithEvents lbl_mensaje As Global.System.Web.UI.WebControls.Label
+    
+    '''<summary>
     '''Profile property.
     '''</summary>
     '''<remarks>

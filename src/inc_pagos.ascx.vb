@@ -59,9 +59,10 @@ Partial Class controles_cnt_inc_pagos
     End Sub
 
     Private Sub s_eliminar()
-        ' Deactivates the payment instead of removing it, then reloads the grid.
+        ' Deactivates the payment instead of removing it, then reloads the grid; an error is shown.
         Dim l_str_error As String = cnt_pagosContrato.f_strActivarXID(CStr(gri_pagos.a_int_valorSeleccionado), CStr(False), web.f_int_usuarioActual, Nothing)
         s_enlazar(a_int_idRegistro)
+        If l_str_error <> "" Then lbl_mensaje.Text = Resources.res_mensajes.errorGuardar & ": " & l_str_error
     End Sub
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load

@@ -93,8 +93,8 @@ Partial Class controles_cnt_inc_visitas
         End If
         If fec_fecha_ff_bus.Texto <> "" Then
             ' The upper date is moved one day forward so visits during the whole last day are
-            ' kept. For example, an end date of 15/03 gives "<= 16/03 00:00".
-            p_str_filtro &= " and [fecha_ff] <= convert(smalldatetime, '" & Format(fec_fecha_ff_bus.FechaSeleccionada.AddDays(1), "dd/MM/yyyy") & "',103)"
+            ' kept. For example, an end date of 15/03 gives "< 16/03 00:00".
+            p_str_filtro &= " and [fecha_ff] < convert(smalldatetime, '" & Format(fec_fecha_ff_bus.FechaSeleccionada.AddDays(1), "dd/MM/yyyy") & "',103)"
         End If
 
         If bus_equipo.ValorSeleccionado > 0 Then

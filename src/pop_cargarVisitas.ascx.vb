@@ -226,7 +226,8 @@ Partial Public Class controles_cnt_pop_cargarVisitas
                 ' Only the inconsistency message is written to the log file.
                 l_str_log = l_str_mensajeInconsistencia
 
-                txtLog.Text &= vbCrLf & l_str_mensajeInconsistencia
+                ' A line break goes before the message only when something is already logged.
+                txtLog.Text &= IIf(txtLog.Text = "", l_str_mensajeInconsistencia, vbCrLf & l_str_mensajeInconsistencia)
                 txtLog.Text &= f_str_guardarArchivoPlano(
                     Me.Server.MapPath("../../plantillas/temp") & "/log" &
                     Right(m_str_tabla, m_str_tabla.Length - 4) & "_" &

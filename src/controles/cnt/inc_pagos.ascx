@@ -9,3 +9,4 @@
     <ctl:BotonImagen ID="bti_actualizar" runat="server" ImageUrl="~/imagenes/actualizar.png" AlternateText="Actualizar" ToolTip="Actualizar" CausesValidation="false" />
 </div>
 <uc:grilla ID="gri_pagos" runat="server" />
+<asp:Label ID="lbl_mensaje" runat="server" CssClass="lbl_mensaje" EnableViewState="false" />

@@ -25,3 +25,4 @@
 </asp:GridView>
 <ctl:BotonImagen ID="bti_aceptar" runat="server" ImageUrl="~/imagenes/aceptar.png" AlternateText="Aceptar" ToolTip="Aceptar" ValidationGroup="sucursales" />
 <asp:ValidationSummary ID="vls" runat="server" ValidationGroup="sucursales" />
+<asp:Label ID="lbl_mensaje" runat="server" CssClass="lbl_mensaje" EnableViewState="false" />
