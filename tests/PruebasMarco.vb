@@ -67,7 +67,7 @@ Public Class PruebasMarco
     Public Sub BotonDeImagenCorreSuScriptYValidaSinEnviarPorSuCuenta()
         ' Pedida por un navegador con script, la página valida en el cliente. Nueva visita de un aire
         ' (sin horómetro): pop_crearVisita agrega al clic de guardar su script, que enciende la fecha.
-        Dim l_frm As New Formulario("forms/cnt/cnt_contrato.aspx?id=1", "Mozilla/5.0 (X11; Linux x86_64) AppleWebKit/537.36 (KHTML, like Gecko) Chrome/120.0 Safari/537.36")
+        Dim l_frm As New Formulario("forms/cnt/cnt_contrato.aspx?id=1", c_str_navegador)
         l_frm.s_pulsar("inc_visitas$bti_nuevo")
         l_frm.s_fijar("ctl_componente$bus_equipo$ddl_valor", "2")
         l_frm.s_postback("ctl_componente$bus_equipo$ddl_valor", "")

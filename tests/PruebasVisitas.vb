@@ -172,7 +172,7 @@ Public Class PruebasVisitas
         Dim l_int_contrato As Integer = f_int_contrato()
         Dim l_int_ids As Integer() = f_int_equipo(l_int_contrato, 6, 2, 8)
         ' Pedida por un navegador: elegir horómetro o fecha es obligatorio en el cliente.
-        Dim l_frm As Formulario = f_frm_nuevaVisita(l_int_contrato, l_int_ids(0), 3, "Mozilla/5.0 (X11; Linux x86_64) AppleWebKit/537.36 (KHTML, like Gecko) Chrome/120.0 Safari/537.36")
+        Dim l_frm As Formulario = f_frm_nuevaVisita(l_int_contrato, l_int_ids(0), 3, c_str_navegador)
         Assert.Contains("rfv_ajustarManuales.errormessage", l_frm.a_str_html)
         Assert.DoesNotContain("rfv_ajustarManuales.enabled", l_frm.a_str_html)
         ' Por horómetro sin horómetro: el aviso y el popup sigue abierto.

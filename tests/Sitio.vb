@@ -11,6 +11,11 @@ Public Module Sitio
     Public Const c_str_base As String = "http://127.0.0.1:8080/"
 
     ''' <summary>
+    ''' Un navegador con script: a él la página le da la validación en el cliente.
+    ''' </summary>
+    Public Const c_str_navegador As String = "Mozilla/5.0 (X11; Linux x86_64) AppleWebKit/537.36 (KHTML, like Gecko) Chrome/120.0 Safari/537.36"
+
+    ''' <summary>
     ''' Cuerpo de la página pedida con GET (falla si la respuesta no es 200).
     ''' </summary>
     Public Function f_str_obtener(ByVal p_str_ruta As String) As String
