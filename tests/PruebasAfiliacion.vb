@@ -5,7 +5,7 @@ Imports samm_catalogos
 Imports samm_logica
 
 ''' <summary>
-''' Afiliación de equipos (J15), sus temparios (J14), renovación (J12) y detalle de visita (J10).
+''' Afiliación de equipos, sus temparios, renovación del contrato y detalle de visita.
 ''' </summary>
 Public Class PruebasAfiliacion
 
@@ -76,7 +76,7 @@ Public Class PruebasAfiliacion
     End Sub
 
     <Fact>
-    Public Sub J15InformacionDeEquiposDeLaAfiliacion()
+    Public Sub InformacionDeEquiposDeLaAfiliacion()
         Dim l_int_ids As Integer() = f_int_nuevaAfiliacion(True, 6, 7)
         Dim l_str_url As String = "forms/cnt/cnt_afiliacion.aspx?id=" & l_int_ids(0)
         Dim l_frm As New Formulario(l_str_url)
@@ -94,7 +94,7 @@ Public Class PruebasAfiliacion
         Assert.Equal(250.5, New equ_equipo(l_int_equipo, -1).a_dbl_horometroActual)
         Assert.Equal(5, New equ_equipo(l_int_equipo, -1).a_dbl_promedioHoras)
 
-        ' Temparios (J14): sin el 5, quedan 2.
+        ' Temparios del equipo: sin el 5, quedan 2.
         l_frm.s_postback("ctl02$lnk_temparios", "")
         l_frm.s_marcar("ctl04$chb_proyectar", Nothing)
         l_frm.s_pulsar("ctl_componente$bti_aceptar")
@@ -117,7 +117,7 @@ Public Class PruebasAfiliacion
     End Sub
 
     <Fact>
-    Public Sub J14TempariosDeUnEquipo()
+    Public Sub TempariosDeUnEquipo()
         ' Afiliación 1 de la demostración: el montacargas con su OT 1 del tempario 3.
         Dim l_frm As New Formulario("forms/cnt/cnt_afiliacion.aspx?id=1")
         l_frm.s_postback("ctl02$lnk_temparios", "")
@@ -131,7 +131,7 @@ Public Class PruebasAfiliacion
     End Sub
 
     <Fact>
-    Public Sub J15UltimoTrabajoDelEquipoYAvisoDeEquipoSinTemparios()
+    Public Sub UltimoTrabajoDelEquipoYAvisoDeEquipoSinTemparios()
         ' Sin fecha de la afiliación, el tempario 1 (cada 30 días) parte de la última OT vigente del
         ' equipo (05/12/2026), no de su puesta en marcha.
         Dim l_int_ids As Integer() = f_int_nuevaAfiliacion(True, 7)
@@ -148,7 +148,7 @@ Public Class PruebasAfiliacion
     End Sub
 
     <Fact>
-    Public Sub J14UltimoMantenimientoDeUnTemparioQueRigePorDias()
+    Public Sub UltimoMantenimientoDeUnTemparioQueRigePorDias()
         ' Tempario de 10 días o 1000 horas en un modelo con horómetro: sin promedio rigen los días.
         Dim l_int_tempario As Integer = CInt(tablas.f_lng_ejecutar("INSERT INTO [cat_catalogo.tempario] (eid, [catalogo.tempario], periodoDias, periodoHoras, esCiclico, proyectar) VALUES ('1', 'Días u horas', 10, 1000, 1, 1)"))
         Dim l_int_modelo As Integer = CInt(tablas.f_lng_ejecutar("INSERT INTO [cat_catalogo.equipo] (eid, [catalogo.equipo], manejaHorometro) VALUES ('1', 'Modelo con horómetro', 1)"))
@@ -165,7 +165,7 @@ Public Class PruebasAfiliacion
     End Sub
 
     <Fact>
-    Public Sub J12RenovarContrato()
+    Public Sub RenovarContrato()
         Dim l_int_ids As Integer() = f_int_nuevaAfiliacion(False, 7)
         tablas.f_lng_ejecutar("UPDATE cnt_visitaFija SET [id_documento.ot] = 1 WHERE id = @p0", f_int_visita(l_int_ids(2), l_int_ids(0), False, 1, #6/1/2027#))
         Dim l_frm As Formulario = f_frm_popup(l_int_ids(1), "pop_renovarContrato", CStr(l_int_ids(1)))
@@ -181,7 +181,7 @@ Public Class PruebasAfiliacion
     End Sub
 
     <Fact>
-    Public Sub J10DetalleDeVisita()
+    Public Sub DetalleDeVisita()
         ' Afiliación por trabajo del montacargas (ce 2) y de un aire (ce 3).
         Dim l_int_ids As Integer() = f_int_nuevaAfiliacion(True, 6, 7)
         Dim l_int_porHoras As Integer = f_int_visita(l_int_ids(2), l_int_ids(0), True, 3, #2/1/2027#)
@@ -229,7 +229,7 @@ Public Class PruebasAfiliacion
     End Sub
 
     <Fact>
-    Public Sub J10TemparioDeTodasLasVisitasTipoDeCatalogoYVisitaConOt()
+    Public Sub TemparioDeTodasLasVisitasTipoDeCatalogoYVisitaConOt()
         Dim l_int_ids As Integer() = f_int_nuevaAfiliacion(True, 7)
         Dim l_int_visita As Integer = f_int_visita(l_int_ids(2), l_int_ids(0), False, 1, #3/1/2027#)
         Dim l_int_otra As Integer = f_int_visita(l_int_ids(2), l_int_ids(0), False, 1, #4/1/2027#)

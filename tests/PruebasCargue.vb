@@ -6,7 +6,7 @@ Imports capadatos.samm_datos
 Imports Xunit
 
 ''' <summary>
-''' Cargue de visitas periódicas desde una hoja de cálculo (J16): la página y las reglas de la proyección.
+''' Cargue de visitas periódicas desde una hoja de cálculo: la página y las reglas de la proyección.
 ''' </summary>
 Public Class PruebasCargue
 

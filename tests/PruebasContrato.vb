@@ -3,7 +3,7 @@ Imports capadatos.samm_datos
 Imports Xunit
 
 ''' <summary>
-''' Las pestañas simples del formulario del contrato (J1 a J6), como las usa una persona; cada prueba
+''' Las pestañas simples del formulario del contrato, como las usa una persona; cada prueba
 ''' trabaja sobre un contrato propio, nuevo y vacío.
 ''' </summary>
 Public Class PruebasContrato

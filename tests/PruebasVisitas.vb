@@ -4,7 +4,7 @@ Imports capadatos.samm_datos
 Imports samm_logica
 
 ''' <summary>
-''' Equipos y visitas del contrato (J7, J8, J9, J11, J13, J17): lo que hace una persona en el sitio y las
+''' Equipos y visitas del contrato: lo que hace una persona en el sitio y las
 ''' reglas en que se apoya.
 ''' </summary>
 Public Class PruebasVisitas
@@ -96,7 +96,7 @@ Public Class PruebasVisitas
 
 #Region "Trabajos"
     <Fact>
-    Public Sub J7_FiltraPorZonaConSubzonasGuardaPrecioYQuitaEquipo()
+    Public Sub EquiposFiltraPorZonaConSubzonasGuardaPrecioYQuitaEquipo()
         Dim l_int_contrato As Integer = f_int_contrato()
         Dim l_int_medellin As Integer() = f_int_equipo(l_int_contrato, 7, 3, 0)
         Dim l_int_barranquilla As Integer() = f_int_equipo(l_int_contrato, 7, 5, 0)
@@ -125,7 +125,7 @@ Public Class PruebasVisitas
     End Sub
 
     <Fact>
-    Public Sub J8_FiltraPaginaYSeleccionHabilitaBotones()
+    Public Sub VisitasFiltraPaginaYSeleccionHabilitaBotones()
         Dim l_int_contrato As Integer = f_int_contrato()
         Dim l_int_ce As Integer = f_int_equipo(l_int_contrato, 7, 2, 0)(1)
         For l_int_dia As Integer = 1 To 11
@@ -155,7 +155,7 @@ Public Class PruebasVisitas
     End Sub
 
     ''' <summary>
-    ''' Abre J9 desde J8 (visitas desde el 01/11/2026) y elige el equipo y el tempario.
+    ''' Abre la nueva visita desde la lista de visitas (visitas desde el 01/11/2026) y elige el equipo y el tempario.
     ''' </summary>
     Private Shared Function f_frm_nuevaVisita(ByVal p_int_idContrato As Integer, ByVal p_int_idEquipo As Integer, ByVal p_int_idTempario As Integer, Optional ByVal p_str_navegador As String = Nothing) As Formulario
         Dim l_frm As New Formulario("forms/cnt/cnt_contrato.aspx?id=" & p_int_idContrato, p_str_navegador)
@@ -168,7 +168,7 @@ Public Class PruebasVisitas
     End Function
 
     <Fact>
-    Public Sub J9_CreaVisitaPorHorometroYPorFecha()
+    Public Sub NuevaVisitaPorHorometroYPorFecha()
         Dim l_int_contrato As Integer = f_int_contrato()
         Dim l_int_ids As Integer() = f_int_equipo(l_int_contrato, 6, 2, 8)
         ' Pedida por un navegador: elegir horómetro o fecha es obligatorio en el cliente.
@@ -195,7 +195,7 @@ Public Class PruebasVisitas
     End Sub
 
     <Fact>
-    Public Sub J9_RechazaEquipoSinPromedio()
+    Public Sub NuevaVisitaRechazaEquipoSinPromedio()
         Dim l_int_contrato As Integer = f_int_contrato()
         Dim l_int_ids As Integer() = f_int_equipo(l_int_contrato, 6, 2, 0)
         Dim l_frm As Formulario = f_frm_nuevaVisita(l_int_contrato, l_int_ids(0), 3)
@@ -207,7 +207,7 @@ Public Class PruebasVisitas
     End Sub
 
     <Fact>
-    Public Sub J11_EliminaVisitaManualYRefrescaLista()
+    Public Sub EliminaVisitaManualYRefrescaLista()
         Dim l_int_contrato As Integer = f_int_contrato()
         Dim l_int_visita As Integer = f_int_visita(f_int_equipo(l_int_contrato, 7, 2, 0)(1), Date.Today.AddDays(3))
         Dim l_frm As New Formulario("forms/cnt/cnt_contrato.aspx?id=" & l_int_contrato)
@@ -221,7 +221,7 @@ Public Class PruebasVisitas
     End Sub
 
     <Fact>
-    Public Sub J13_ContratosDelEquipoOMensajeSinContrato()
+    Public Sub ConsultaContratosDelEquipoOMensajeSinContrato()
         Dim l_frm As New Formulario("forms/cnt/cnt_contrato.aspx?id=1&control=cnt/pop_consultar.ascx&parametro=1")
         l_frm.s_fijar("ctl_componente$bus_equipo$ddl_valor", "2")
         l_frm.s_pulsar("ctl_componente$bti_guardar")
@@ -237,7 +237,7 @@ Public Class PruebasVisitas
     End Sub
 
     <Fact>
-    Public Sub J17_MuestraLasFilasQueNoQuedaronOk()
+    Public Sub DetalleDeProgramacionMuestraLasFilasQueNoQuedaronOk()
         Dim l_str_fila As String = "<f><NumeroContrato>CNT-001</NumeroContrato><SerialEquipo>{0}</SerialEquipo><CodigoInventarioCatalogo>TMP-003</CodigoInventarioCatalogo><FechaInicial>01/02/2027</FechaInicial><motivo>{1}</motivo></f>"
         Dim l_str_xml As String = "<d>" & String.Format(l_str_fila, "MC25-0001", "ok") & String.Format(l_str_fila, "XX-9", "Equipo no encontrado") & "</d>"
         Dim l_str_html As String = Sitio.f_str_obtener("forms/cnt/cnt_contrato.aspx?id=1&control=cnt/pop_detalleProgramacion.ascx&parametro=" & Uri.EscapeDataString("x|" & l_str_xml))
