@@ -214,8 +214,8 @@ Public Class controles_cnt_inc_equipos
             str_estrategia &= "* " & f_str_textoDesdeArchivoRecurso("res_metadata", "periodo").ToUpper & "    <BR>"
 
             ' frecuencia
-            If p_detalleVis.a_int_frecuencia = 1 Then
-                str_estrategia &= " - " & f_str_textoDesdeArchivoRecurso("res_metadata", "cnt_contratodetallevisita_frecuencia") & ": " & CType(1, enu_frecuenciaGeneracion).ToString & "   <BR>"
+            If p_detalleVis.a_int_frecuencia = enu_frecuenciaGeneracion.semanal Then
+                str_estrategia &= " - " & f_str_textoDesdeArchivoRecurso("res_metadata", "cnt_contratodetallevisita_frecuencia") & ": " & enu_frecuenciaGeneracion.semanal.ToString & "   <BR>"
                 ' cadaN
                 str_estrategia &= " - " & f_str_textoDesdeArchivoRecurso("res_metadata", "cnt_contratodetallevisita_cadan") & ": " & p_detalleVis.a_dbl_cadaN & "   <BR>"
                 'dia
@@ -227,11 +227,11 @@ Public Class controles_cnt_inc_equipos
                 End If
             Else
                 ' frecuencia
-                str_estrategia &= " - " & f_str_textoDesdeArchivoRecurso("res_metadata", "cnt_contratodetallevisita_frecuencia") & ": " & CType(2, enu_frecuenciaGeneracion).ToString & "   <BR>"
+                str_estrategia &= " - " & f_str_textoDesdeArchivoRecurso("res_metadata", "cnt_contratodetallevisita_frecuencia") & ": " & enu_frecuenciaGeneracion.mensual.ToString & "   <BR>"
                 ' cada N
                 str_estrategia &= " - " & f_str_textoDesdeArchivoRecurso("res_metadata", "cnt_contratodetallevisita_cadan") & ": " & p_detalleVis.a_dbl_cadaN & "   <BR>"
                 ' estrategia
-                If p_detalleVis.a_int_estrategia = 0 Then
+                If p_detalleVis.a_int_estrategia = enu_estrategiaVisita.numeroDia Then
                     ' GetName returns Nothing for a value with no enum member, which concatenates
                     ' as empty text.
                     str_estrategia &= " - " & f_str_textoDesdeArchivoRecurso("res_metadata", "cnt_contratodetallevisita_estrategia") & ": " & [Enum].GetName(GetType(enu_estrategiaVisita), p_detalleVis.a_int_estrategia) & "   <BR>"

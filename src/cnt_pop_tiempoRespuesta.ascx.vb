@@ -37,7 +37,7 @@ Partial Class controles_cnt_pop_tiempoRespuesta
     Private Sub s_inicializarControles()
        txt_tiempo.Attributes("onkeypress") = "javascript:return pulsaNumero(event,this.id,false,true,'" & System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator & "');"
         'cargar la prioridad
-        bus_prioridad.a_str_filtros = "id_tipodocumento=" & 2
+        bus_prioridad.a_str_filtros = "id_tipodocumento=" & doc_subtipoDocumento.SubtipoDocumento.TipoDocumentoOT
         bus_estrategia.s_enlazar()
         bus_prioridad.s_enlazar()
 

@@ -35,8 +35,8 @@ Partial Class controles_cnt_inc_configuracion
             Me.lbl_id_usuario_coordinador.Text = f_str_textoDesdeArchivoRecurso("res_metadata", "cnt_contrato_id_usuario_coordinador")
             Me.lbl_subtipoDocumentoSolicitud.Text = f_str_textoDesdeArchivoRecurso("res_etiquetas_cnt", "enlazar_ot_a_sol")
 
-            Me.bus_subtipoDocumento.a_str_filtros = "id_tipoDocumento=" & 2
-            Me.bus_estadoTipoDocumento.a_str_filtros = "id_tipoDocumento=" & 2
+            Me.bus_subtipoDocumento.a_str_filtros = "id_tipoDocumento=" & capadatos.samm_datos.doc_subtipoDocumento.SubtipoDocumento.TipoDocumentoOT
+            Me.bus_estadoTipoDocumento.a_str_filtros = "id_tipoDocumento=" & capadatos.samm_datos.doc_subtipoDocumento.SubtipoDocumento.TipoDocumentoOT
             Me.bus_subtipoDocumentoSolicitud.a_str_filtros = "active = 1 and id_tipoDocumento = " & 1
             Me.bus_usuario_coordinador.a_str_campo = "nombre"
             Me.bus_usuario_coordinador.a_str_filtros = "id_cargo in (select id from seg_cargo where active=1 and esCoordinador=1)"
@@ -168,7 +168,7 @@ Partial Class controles_cnt_inc_configuracion
     ''' empty view. Required fields get the lblobligatorio style and a mandatory lookup.
     ''' </summary>
     Public Sub camposRequeridosObligatorios()
-        Dim dttDatos As DataTable = camposRequeridos.f_dtt_document(2)
+        Dim dttDatos As DataTable = camposRequeridos.f_dtt_document(capadatos.samm_datos.doc_subtipoDocumento.SubtipoDocumento.TipoDocumentoOT)
         Dim dvDatos As DataView
         dvDatos = New DataView(dttDatos, "columna = 'id_subtipoDocumento'", "", DataViewRowState.CurrentRows)
         If dvDatos.ToTable.Rows(0).Item("requerido") = True Then

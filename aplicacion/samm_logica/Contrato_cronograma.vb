@@ -54,8 +54,8 @@ Namespace samm_logica
             Dim l_int_estrategia As Integer = p_obj_detalle.a_int_estrategia
             ' Por trabajo y/o periódica, con cadaN, día y estrategia en su rango
             If l_dtt_contrato.Rows.Count = 0 OrElse Not (p_obj_detalle.a_bol_porTrabajo OrElse l_int_frecuencia > 0) OrElse
-                (l_int_frecuencia > 0 AndAlso (l_int_frecuencia > 2 OrElse p_obj_detalle.a_dbl_cadaN <= 0 OrElse l_int_dia < 1 OrElse
-                 l_int_dia > If(l_int_frecuencia = 2 AndAlso l_int_estrategia = 0, 31, 7) OrElse (l_int_frecuencia = 2 AndAlso (l_int_estrategia < 0 OrElse l_int_estrategia > 5)))) Then
+                (l_int_frecuencia > 0 AndAlso (l_int_frecuencia > enu_frecuenciaGeneracion.mensual OrElse p_obj_detalle.a_dbl_cadaN <= 0 OrElse l_int_dia < 1 OrElse
+                 l_int_dia > If(l_int_frecuencia = enu_frecuenciaGeneracion.mensual AndAlso l_int_estrategia = enu_estrategiaVisita.numeroDia, 31, 7) OrElse (l_int_frecuencia = enu_frecuenciaGeneracion.mensual AndAlso (l_int_estrategia < 0 OrElse l_int_estrategia > enu_estrategiaVisita.ultimo)))) Then
                 Return "estrategiaInvalida"
             End If
             If p_dtt_equipos Is Nothing OrElse p_dtt_equipos.Rows.Count = 0 Then Return "sinEquipos"
@@ -171,13 +171,13 @@ Namespace samm_logica
         ''' </summary>
         Private Shared Function f_lst_fechasPeriodicas(ByVal p_obj_detalle As cnt_contratoDetalleVisita, ByVal p_dat_inicio As Date, ByVal p_dat_fin As Date) As List(Of Date)
             Dim l_lst_fechas As New List(Of Date)
-            If p_obj_detalle.a_int_frecuencia = 1 Then
+            If p_obj_detalle.a_int_frecuencia = enu_frecuenciaGeneracion.semanal Then
                 Dim l_dat_fecha As Date = f_dat_diaSemana(p_dat_inicio, p_obj_detalle.a_int_dia)
                 While l_dat_fecha <= p_dat_fin
                     l_lst_fechas.Add(l_dat_fecha)
                     l_dat_fecha = l_dat_fecha.AddDays(Math.Max(1, Math.Round(7 * p_obj_detalle.a_dbl_cadaN)))
                 End While
-            ElseIf p_obj_detalle.a_int_frecuencia = 2 Then
+            ElseIf p_obj_detalle.a_int_frecuencia = enu_frecuenciaGeneracion.mensual Then
                 Dim l_dat_mes As New Date(p_dat_inicio.Year, p_dat_inicio.Month, 1)
                 If f_dat_fechaDelMes(l_dat_mes, p_obj_detalle.a_int_dia, p_obj_detalle.a_int_estrategia) < p_dat_inicio Then l_dat_mes = l_dat_mes.AddMonths(1)
                 While f_dat_fechaDelMes(l_dat_mes, p_obj_detalle.a_int_dia, p_obj_detalle.a_int_estrategia) <= p_dat_fin
@@ -193,7 +193,7 @@ Namespace samm_logica
         ''' enésimo día de la semana dia (el quinto que el mes no tiene es el último).
         ''' </summary>
         Friend Shared Function f_dat_fechaDelMes(ByVal p_dat_mes As Date, ByVal p_int_dia As Integer, ByVal p_int_estrategia As Integer) As Date
-            If p_int_estrategia = 0 Then Return p_dat_mes.AddDays(Math.Min(p_int_dia, Date.DaysInMonth(p_dat_mes.Year, p_dat_mes.Month)) - 1)
+            If p_int_estrategia = enu_estrategiaVisita.numeroDia Then Return p_dat_mes.AddDays(Math.Min(p_int_dia, Date.DaysInMonth(p_dat_mes.Year, p_dat_mes.Month)) - 1)
             Dim l_dat_fecha As Date = f_dat_diaSemana(p_dat_mes, p_int_dia).AddDays(7 * (p_int_estrategia - 1))
             Return If(l_dat_fecha.Month = p_dat_mes.Month, l_dat_fecha, l_dat_fecha.AddDays(-7))
         End Function
