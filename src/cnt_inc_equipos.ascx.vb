@@ -53,7 +53,7 @@ Public Class controles_cnt_inc_equipos
         End If
         'enlaza busquedaAvanzada buscando solo los modelos de los contratos relacionados al 
         '' modelos que no estan retirados
-        CType(bus_equipo, samm_controles.busquedaAvanzada).a_str_filtros = "id in (select id_equipo from cnt_contratoEquipo where id_contrato=" & _
+        bus_equipo.a_str_filtros = "id in (select id_equipo from cnt_contratoEquipo where id_contrato=" & _
         a_int_idRegistro & " and active=1 group by id_equipo) **/**contrato**/**"
 
         'enlaza el busqueda avanzada de sucursal a partir del tercero(cliente) de cada contrato
@@ -64,7 +64,7 @@ Public Class controles_cnt_inc_equipos
             dr_contrato = dtt_contrato.Rows(dtt_contrato.Rows.Count - 1)
             int_proveedor = CInt(dr_contrato.Item("id_tercero"))
         End If
-        CType(bus_sucursal, samm_controles.busquedaAvanzada).a_str_filtros = "id in (select id from ter_sucursal where id_tercero=" & int_proveedor & " and active=1)"
+        bus_sucursal.a_str_filtros = "id in (select id from ter_sucursal where id_tercero=" & int_proveedor & " and active=1)"
         bus_sucursal.s_enlazar()
 
         bus_equipo.s_enlazar()

@@ -12,7 +12,7 @@ Partial Class controles_cnt_pop_detalleProgramacion
         MyBase.s_establecerParametro(p_str_datos)
         ' Only the text after the first "|" is used, and it is read as XML.
         If p_str_datos.Contains("|") Then
-            s_enlazarGrilla(p_str_datos.Split(CChar("|"))(1))
+            s_enlazarGrilla(p_str_datos.Split("|"c)(1))
         End If
     End Sub
 
@@ -25,7 +25,7 @@ Partial Class controles_cnt_pop_detalleProgramacion
             For Each dcf As DataControlField In grd_programacion.Columns
                 With dcf
                     If .HeaderText.Contains(",") Then
-                        .HeaderText = samm_web.web.f_str_textoDesdeArchivoRecurso(.HeaderText.Split(CChar(","))(0), .HeaderText.Split(CChar(","))(1))
+                        .HeaderText = samm_web.web.f_str_textoDesdeArchivoRecurso(.HeaderText.Split(","c)(0), .HeaderText.Split(","c)(1))
                     End If
                 End With
             Next

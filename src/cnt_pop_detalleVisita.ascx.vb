@@ -278,7 +278,7 @@ Partial Class controles_cnt_pop_detalleVisita
             Dim l_obj_visita As New samm_datos.cnt_visitaFija(a_int_idRegistro, web.f_int_usuarioActual)
             ' This flag must be set before the calls below, which read it to lock catalogue
             ' editing, date shifting and OT creation.
-            a_bol_tieneOT = CBool(IIf(l_obj_visita.a_int_id_documento_ot > 0, True, False))
+            a_bol_tieneOT = l_obj_visita.a_int_id_documento_ot > 0
             s_mostrarControles()
             s_inicializarControles(l_obj_visita)
             s_mostrarInfoBasica(l_obj_visita)
@@ -672,7 +672,7 @@ Partial Class controles_cnt_pop_detalleVisita
                 m_str_filtroCatalogo = hdi_tipocatalogo.Value
                 CType(Page, samm_web.FormularioASPX).popup.a_str_valorbus = bus_tipoCatalogo.ClientID & "|" & hdi_tipocatalogo.Value
             Else
-                m_str_filtroCatalogo = CStr(CType(Page, samm_web.FormularioASPX).popup.a_str_valorbus.Split("|")(1))
+                m_str_filtroCatalogo = CType(Page, samm_web.FormularioASPX).popup.a_str_valorbus.Split("|")(1)
             End If
             ' An empty type clears the temporary filter without rebinding.
             If m_str_filtroCatalogo <> "" Then
@@ -682,7 +682,7 @@ Partial Class controles_cnt_pop_detalleVisita
                 bus_catalogo.a_str_filtroTemporal = ""
             End If
         ElseIf CType(Page, samm_web.FormularioASPX).popup.a_str_valorbus <> "" Then
-            m_str_filtroCatalogo = CStr(CType(Page, samm_web.FormularioASPX).popup.a_str_valorbus.Split("|")(1))
+            m_str_filtroCatalogo = CType(Page, samm_web.FormularioASPX).popup.a_str_valorbus.Split("|")(1)
             ' f_str_idNumerico keeps the filter numeric, e.g. "7" gives "7" and "x" gives "0"; an
             ' empty type lists every part.
             bus_catalogo.a_str_filtroTemporal = If(m_str_filtroCatalogo = "", "", "cat_subtipoCatalogo_id_tipoCatalogo=" & f_str_idNumerico(m_str_filtroCatalogo))
@@ -774,7 +774,7 @@ Partial Class controles_cnt_pop_detalleVisita
         Dim l_dtt_ordenes As DataTable
         ' Distinct technical reports of the OT, shown as "REP-" plus the report number. The grid
         ' is bound only when an OT id is given.
-        l_dtt_ordenes = samm_datos.ort_programacion.f_dttort_programaciones("[id_documento.ot]=" & CStr(p_int_id_documento) & " and id_reporteTecnico <> 0", "id_reporteTecnico", "distinct id_reporteTecnico,'REP-' + ort_reporteTecnico_numero as reporte", web.f_str_empresaActual)
+        l_dtt_ordenes = samm_datos.ort_programacion.f_dttort_programaciones("[id_documento.ot]=" & p_int_id_documento & " and id_reporteTecnico <> 0", "id_reporteTecnico", "distinct id_reporteTecnico,'REP-' + ort_reporteTecnico_numero as reporte", web.f_str_empresaActual)
         If p_int_id_documento > 0 Then
             Dim l_int_idReporteTecnico As Integer
             grv_reportes.DataSource = l_dtt_ordenes

@@ -70,7 +70,7 @@ Partial Class controles_cnt_pop_temparios
             ' gives 2.
             Dim i As Integer = 0
             If Not p_str = "" Then
-                i = p_str.Split(CChar(",")).Length
+                i = p_str.Split(","c).Length
             End If
             Dim enci As Boolean = False
             Dim p_dtt_equipos As DataTable = capadatos.samm_datos.equ_equipo.f_dttequ_equipos("id = " + a_int_idEquipo.ToString, "", "id,[cat_catalogo.equipo_manejaHorometro] manejaHorometro, promedioHoras", f_str_empresaActual())
@@ -93,7 +93,7 @@ Partial Class controles_cnt_pop_temparios
                 ' incoming list, which replaces the proyectar value read from the database.
                 enci = False
                 If Not p_str = "" Then
-                    For Each str As String In p_str.Split(CChar(","))
+                    For Each str As String In p_str.Split(","c)
                         ' For an entry without "#", Split returns the whole entry, so plain ids
                         ' compare the same way.
                         If row("id") = str.Split("#")(0) Then
@@ -167,7 +167,7 @@ Partial Class controles_cnt_pop_temparios
                 ' A header of the form "file,key" is a resource lookup. Once translated, a header
                 ' without a comma is left alone on later calls.
                 If dcf.HeaderText.Contains(",") Then
-                    dcf.HeaderText = samcore.Aplicacion.f_str_textoRecurso(dcf.HeaderText.Split(CChar(","))(0), dcf.HeaderText.Split(CChar(","))(1))
+                    dcf.HeaderText = samcore.Aplicacion.f_str_textoRecurso(dcf.HeaderText.Split(","c)(0), dcf.HeaderText.Split(","c)(1))
                 End If
             Next
             grd_tempario.DataSource = p_dtt_temparios
@@ -229,7 +229,7 @@ Partial Class controles_cnt_pop_temparios
             Return ""
         Else
             ' Drops the leading comma added before the first id.
-            Return CStr(str_id_tempario.Substring(1))
+            Return str_id_tempario.Substring(1)
         End If
     End Function
 
@@ -303,7 +303,7 @@ Partial Class controles_cnt_pop_temparios
             obj_tra.a_int_id_estadoEquipo = obj_equipo.a_int_id_estadoEquipo
             ' Setting the report id lets the ot column in s_establecerParametro find this order,
             ' since that query requires id_reporteTecnico > 0.
-            obj_tra.a_int_id_reporteTecnico = CInt(str.Split(CChar("|"))(1))
+            obj_tra.a_int_id_reporteTecnico = CInt(str.Split("|"c)(1))
             obj_tra.a_int_id_tercero = obj_equipo.a_int_id_tercero
             obj_tra.a_int_id_sucursal = obj_equipo.a_int_id_sucursal
             obj_tra.a_int_id_tipoTrazabilidad = capadatos.samm_datos.equ_trazabilidad.TipoTrazabilidad.ot

@@ -123,7 +123,7 @@ Partial Class controles_cnt_inc_informacionEquipos
                 ' When the affiliation carries a template, it is written into the stored list for
                 ' this equipment on every load. It replaces any earlier entry for the same
                 ' equipment.
-                s_editarEquiposYTemparios(CStr(l_dri_temp("id_equipo") & "|" & l_afi.a_int_idTempario.ToString))
+                s_editarEquiposYTemparios(l_dri_temp("id_equipo") & "|" & l_afi.a_int_idTempario.ToString)
             End If
 
             If m_str_equiposYTemparos IsNot Nothing AndAlso m_str_equiposYTemparos <> "" Then
@@ -131,12 +131,12 @@ Partial Class controles_cnt_inc_informacionEquipos
                     If l_str_equipo.Contains("|") Then
                         If l_dri_temp("id_equipo") = l_str_equipo.Split("|"c)(0) Then
                             If l_str_equipo.Split("|"c)(1) <> "" Then
-                                l_dri_temp("id_temparios") = CStr(l_dri_temp("id_equipo") & "|" & l_str_equipo.Split("|"c)(1))
+                                l_dri_temp("id_temparios") = l_dri_temp("id_equipo") & "|" & l_str_equipo.Split("|"c)(1)
                                 ' The count comes from the comma-separated list. "5|1,2" gives 2,
                                 ' because the "5|" prefix sits inside the first piece.
                                 l_dri_temp("temparios") = l_dri_temp("id_temparios").ToString.Split(","c).Length
                             Else
-                                l_dri_temp("id_temparios") = CStr(l_dri_temp("id_equipo") & "|")
+                                l_dri_temp("id_temparios") = l_dri_temp("id_equipo") & "|"
                                 l_dri_temp("temparios") = 0
                             End If
                         End If
@@ -570,7 +570,7 @@ Partial Class controles_cnt_inc_informacionEquipos
 
         ' The first entry for this control starts the list on its own.
         If m_str_equiposYTemparos Is Nothing Then
-            l_str_filtro = CStr("-" & p_str)
+            l_str_filtro = "-" & p_str
         Else
             Dim l_bol_existe As Boolean = False
 

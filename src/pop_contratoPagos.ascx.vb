@@ -60,7 +60,7 @@ Partial Class controles_cnt_pop_contratoPagos
         If p_int_idRegistro > 0 Then
             Dim oca_contratoPagos As New capadatos.samm_datos.cnt_pagosContrato(p_int_idRegistro, samm_web.web.f_int_usuarioActual())
             txt_pagosContrato.Text = oca_contratoPagos.a_str_pagosContrato
-            CType(fec_fecha_ff, samm_controles.fechaAvanzada).FechaSeleccionada = oca_contratoPagos.a_dat_fecha_ff
+            fec_fecha_ff.FechaSeleccionada = oca_contratoPagos.a_dat_fecha_ff
             ' The amount is shown in the current culture's currency format.
             txt_valor.Text = String.Format("{0:C}", oca_contratoPagos.a_dbl_valor)
         End If
@@ -71,7 +71,7 @@ Partial Class controles_cnt_pop_contratoPagos
         Dim str_resultado As String = ""
 
         oca_contratoPagos.a_str_pagosContrato = txt_pagosContrato.Text
-        oca_contratoPagos.a_dat_fecha_ff = CType(fec_fecha_ff, samm_controles.fechaAvanzada).FechaSeleccionada
+        oca_contratoPagos.a_dat_fecha_ff = fec_fecha_ff.FechaSeleccionada
         oca_contratoPagos.a_dbl_valor = txt_valor.Text
         oca_contratoPagos.a_int_id_contrato = a_int_idRegistro
 
