@@ -43,7 +43,7 @@ Public Class controles_cnt_inc_equipos
     ''' to this contract and its client.
     ''' </summary>
     Public Overrides Sub s_enlazar(ByVal p_id As Integer)
-        Dim dr_contrato As DataRow, dtt_contrato As DataTable, int_proveedor As Integer
+        Dim dr_contrato As DataRow, dtt_contrato As DataTable, int_cliente As Integer
         MyBase.s_enlazar(p_id)
         ' The grid is bound only for a saved contract. The search filters below are built with the
         ' id either way.
@@ -62,9 +62,9 @@ Public Class controles_cnt_inc_equipos
         ' saved yet), the client stays 0 and no branch is offered.
         If dtt_contrato.Rows.Count > 0 Then
             dr_contrato = dtt_contrato.Rows(dtt_contrato.Rows.Count - 1)
-            int_proveedor = CInt(dr_contrato.Item("id_tercero"))
+            int_cliente = CInt(dr_contrato.Item("id_tercero"))
         End If
-        bus_sucursal.a_str_filtros = "id in (select id from ter_sucursal where id_tercero=" & int_proveedor & " and active=1)"
+        bus_sucursal.a_str_filtros = "id in (select id from ter_sucursal where id_tercero=" & int_cliente & " and active=1)"
         bus_sucursal.s_enlazar()
 
         bus_equipo.s_enlazar()
@@ -80,7 +80,7 @@ Public Class controles_cnt_inc_equipos
 
     Private Sub s_enlazarGrilla()
         Dim dr_det As DataRow, dtt_detalle As DataTable, _
-        dtt_visitas As DataTable, det_visita As cnt_contratoDetalleVisita, int_proveedor As Integer, _
+        dtt_visitas As DataTable, det_visita As cnt_contratoDetalleVisita, int_idUsuario As Integer, _
         dpr_tercero As ter_tercero, sucursalActual As ter_sucursal
         Dim str_filtro As String
 
@@ -109,13 +109,12 @@ Public Class controles_cnt_inc_equipos
         dtt_detalle.Columns.Add("visitasGeneradas")
         dtt_detalle.Columns.Add("estrategia")
         dtt_detalle.Columns.Add("est_muestra")
-        ' Here int_proveedor holds the current user id, which the entity constructors below need.
-        int_proveedor = f_int_usuarioActual()
+        int_idUsuario = f_int_usuarioActual()
         For Each dr_det In dtt_detalle.Rows
-            dpr_tercero = New ter_tercero(CInt(dr_det.Item("equ_equipo_id_tercero")), int_proveedor)
+            dpr_tercero = New ter_tercero(CInt(dr_det.Item("equ_equipo_id_tercero")), int_idUsuario)
             dr_det.Item("tercero") = dpr_tercero.a_str_tercero
 
-            sucursalActual = New ter_sucursal(CInt(dr_det.Item("equ_equipo_id_sucursal")), int_proveedor)
+            sucursalActual = New ter_sucursal(CInt(dr_det.Item("equ_equipo_id_sucursal")), int_idUsuario)
             dr_det.Item("sucursal") = sucursalActual.a_str_sucursal
 
             'todos los campos numericos no llenos quedaran con cero
@@ -129,7 +128,7 @@ Public Class controles_cnt_inc_equipos
             'campo información estrategia
             'obtiene dt de detalle visita
 
-            det_visita = New cnt_contratoDetalleVisita(CInt(dr_det.Item("id_contratoDetallevisita")), int_proveedor)
+            det_visita = New cnt_contratoDetalleVisita(CInt(dr_det.Item("id_contratoDetallevisita")), int_idUsuario)
             dr_det.Item("estrategia") = f_str_estrategia(det_visita)
 
             'campo visitas generadas
@@ -155,7 +154,7 @@ Public Class controles_cnt_inc_equipos
         grd_equipo.DataBind()
         ' This must run after DataBind, because it walks grd_equipo.Rows, which only exist once
         ' the grid is bound.
-        s_asignarEstrategias(dtt_detalle, int_proveedor)
+        s_asignarEstrategias(dtt_detalle, int_idUsuario)
 
     End Sub
 
@@ -293,13 +292,13 @@ Public Class controles_cnt_inc_equipos
         End If
     End Sub
     Private Sub s_guardar()
-        Dim int_proveedor As Integer, cnt_equipo As cnt_contratoEquipo, _
+        Dim int_idUsuario As Integer, cnt_equipo As cnt_contratoEquipo, _
         lbl_id As Label, tbx_text As TextBox
-        int_proveedor = f_int_usuarioActual()
+        int_idUsuario = f_int_usuarioActual()
         ' Only the rows of the current page are saved.
         For Each grd_linea As GridViewRow In grd_equipo.Rows
             lbl_id = DirectCast(grd_linea.FindControl("lbl_id"), Label)
-            cnt_equipo = New cnt_contratoEquipo(CInt(lbl_id.Text), int_proveedor)
+            cnt_equipo = New cnt_contratoEquipo(CInt(lbl_id.Text), int_idUsuario)
 
             tbx_text = DirectCast(grd_linea.FindControl("txt_visita"), TextBox)
             ' CDbl throws on empty or non-numeric text. Rows before the failing one have already

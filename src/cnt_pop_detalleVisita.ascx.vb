@@ -285,7 +285,7 @@ Partial Class controles_cnt_pop_detalleVisita
             s_mostrarFechaOT(l_obj_visita)
             s_mostrarCatalogoAsociado()
             s_controlCrearOT(l_obj_visita)
-            s_mostratControlCrearOT(l_obj_visita)
+            s_mostrarControlCrearOT(l_obj_visita)
             s_inicializarAjustarCronograma(l_obj_visita)
             ' Only visits not generated from a contract detail visit can be deleted.
             bti_eliminar.Visible = l_obj_visita.a_int_id_contratoDetalleVisita = 0
@@ -403,7 +403,7 @@ Partial Class controles_cnt_pop_detalleVisita
     '* Modificado:  2013/05/14
     '***************************************************************
     '
-    Private Sub s_mostratControlCrearOT(ByVal p_obj_visita As samm_datos.cnt_visitaFija)
+    Private Sub s_mostrarControlCrearOT(ByVal p_obj_visita As samm_datos.cnt_visitaFija)
         Dim l_obj_seguridad As samm_logica.Seguridad
         ' Creation stays enabled only when the visit passes validation and the button is still
         ' enabled. The role's "crear" permission on doc_documento_ot then decides.
@@ -754,13 +754,13 @@ Partial Class controles_cnt_pop_detalleVisita
         If m_str_visitas <> "" Then
             For Each l_str_visita As String In m_str_visitas.Split(",")
                 l_obj_visita = New samm_datos.cnt_visitaFija(CInt(l_str_visita), web.f_int_usuarioActual)
-                lbl_mensaje.Text = s_agregarOTaVisita(l_obj_ot, l_obj_visita)
+                lbl_mensaje.Text = f_str_agregarOTaVisita(l_obj_ot, l_obj_visita)
                 If lbl_mensaje.Text <> "" Then
                     Exit For
                 End If
             Next
         Else
-            lbl_mensaje.Text = s_agregarOTaVisita(l_obj_ot, l_obj_visita)
+            lbl_mensaje.Text = f_str_agregarOTaVisita(l_obj_ot, l_obj_visita)
         End If
     End Sub
     '***************************************************************
@@ -796,7 +796,7 @@ Partial Class controles_cnt_pop_detalleVisita
     '* Modificado:  2014/06/23
     '***************************************************************
     '
-    Private Function s_agregarOTaVisita(ByRef p_obj_ot As samm_datos.doc_documento_ot, ByVal p_obj_visita As samm_datos.cnt_visitaFija) As String
+    Private Function f_str_agregarOTaVisita(ByRef p_obj_ot As samm_datos.doc_documento_ot, ByVal p_obj_visita As samm_datos.cnt_visitaFija) As String
         ' With an OT, the visit is linked, its items are added and, without an error, the host is
         ' notified, once per visit. Without one, a visit that passes validation reports a save error; one that fails
         ' reports the missing subtype, but only when no OT is linked.

@@ -72,7 +72,7 @@ Partial Class controles_cnt_pop_temparios
             If Not p_str = "" Then
                 i = p_str.Split(","c).Length
             End If
-            Dim enci As Boolean = False
+            Dim encontrado As Boolean = False
             Dim p_dtt_equipos As DataTable = capadatos.samm_datos.equ_equipo.f_dttequ_equipos("id = " + a_int_idEquipo.ToString, "", "id,[cat_catalogo.equipo_manejaHorometro] manejaHorometro, promedioHoras", f_str_empresaActual())
             For Each row As DataRow In p_dtt_temparios.Rows
 
@@ -91,13 +91,13 @@ Partial Class controles_cnt_pop_temparios
                 End If
                 ' Reset per row. A row is marked for projection only when its id is in the
                 ' incoming list, which replaces the proyectar value read from the database.
-                enci = False
+                encontrado = False
                 If Not p_str = "" Then
                     For Each str As String In p_str.Split(","c)
                         ' For an entry without "#", Split returns the whole entry, so plain ids
                         ' compare the same way.
                         If row("id") = str.Split("#")(0) Then
-                            enci = True
+                            encontrado = True
                             If str.Contains("#") Then
                                 ' The date was written as dd/MM/yyyy HH:mm and is read back by
                                 ' CDate with the current culture.
@@ -139,12 +139,12 @@ Partial Class controles_cnt_pop_temparios
                                 Else
                                     Dim p_dtt_ot As DataTable = capadatos.samm_datos.doc_documento_ot.f_dttdoc_documento_otes("active = 1 and id_equipo = " + a_int_idEquipo.ToString + " and id in( select id_documento from [view_doc_documento_catalogo_tempario] )", "doc_Documento_ot_fechaCierre_ff desc", "Top 1 doc_Documento_ot_fechaCierre_ff ", f_str_empresaActual())
                                     If p_dtt_ot.Rows.Count > 0 Then
-                                        Dim fechaUltimoManteniminetoCalculada As Date = CDate(p_dtt_ot.Rows(0)("doc_Documento_ot_fechaCierre_ff"))
+                                        Dim fechaUltimoMantenimientoCalculada As Date = CDate(p_dtt_ot.Rows(0)("doc_Documento_ot_fechaCierre_ff"))
                                         ' Back-dates from the contract when the last order is too
                                         ' old, so the next service falls due on the contract date.
                                         ' Example: contract day 100, period 30, last order day 60.
                                         ' Since 60+30 < 100, fechaman becomes day 70.
-                                        If fechaUltimoManteniminetoCalculada.AddDays(row("periodoDias")) > fechaGeneracionContrato Then
+                                        If fechaUltimoMantenimientoCalculada.AddDays(row("periodoDias")) > fechaGeneracionContrato Then
                                             row("fechaman") = p_dtt_ot.Rows(0)("doc_Documento_ot_fechaCierre_ff")
                                         Else
                                             row("fechaman") = fechaGeneracionContrato.AddDays(-row("periodoDias"))
@@ -159,7 +159,7 @@ Partial Class controles_cnt_pop_temparios
                         End If
                     Next
                 End If
-                row("proyectar") = enci
+                row("proyectar") = encontrado
             Next
             ' Shows selected over available, for example "tempario: 2/5".
             lbl_total.Text = Resources.res_metadata.cat_catalogo_tempario_catalogo_tempario + ": " + i.ToString + "/" + p_dtt_temparios.Rows.Count.ToString

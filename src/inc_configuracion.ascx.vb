@@ -5,8 +5,8 @@ Imports samm_controles
 Partial Class controles_cnt_inc_configuracion
     Inherits Componente
 
-    Private t_obj1 As System.Web.UI.Control
-    Private t_obj2 As System.Web.UI.Control
+    Private t_obj_tiemposRespuesta As System.Web.UI.Control
+    Private t_obj_tiposServicio As System.Web.UI.Control
 
     Public Property a_int_idRegistroSeleccionado() As Integer
         Get
@@ -138,25 +138,25 @@ Partial Class controles_cnt_inc_configuracion
 
         ' This runs on every Load and again from s_enlazar. Instances added earlier in the same
         ' request are removed first, or each panel would hold two copies.
-        Me.pnl_tiemposRespuesta.Controls.Remove(t_obj1)
-        Me.pnl_tiposServicio.Controls.Remove(t_obj2)
+        Me.pnl_tiemposRespuesta.Controls.Remove(t_obj_tiemposRespuesta)
+        Me.pnl_tiposServicio.Controls.Remove(t_obj_tiposServicio)
 
-        t_obj1 = Me.LoadControl("../../controles/cnt/inc_tiemposRespuesta.ascx")
-        t_obj2 = Me.LoadControl("../../controles/cnt/inc_tiposServicio.ascx")
+        t_obj_tiemposRespuesta = Me.LoadControl("../../controles/cnt/inc_tiemposRespuesta.ascx")
+        t_obj_tiposServicio = Me.LoadControl("../../controles/cnt/inc_tiposServicio.ascx")
 
-        Me.pnl_tiemposRespuesta.Controls.Add(t_obj1)
-        Me.pnl_tiposServicio.Controls.Add(t_obj2)
+        Me.pnl_tiemposRespuesta.Controls.Add(t_obj_tiemposRespuesta)
+        Me.pnl_tiposServicio.Controls.Add(t_obj_tiposServicio)
         Me.pnl_tiemposRespuesta.GroupingText = f_str_textoDesdeArchivoRecurso("res_metadata", "cnt_tiemporespuesta_tiemporespuesta")
         Me.pnl_tiposServicio.GroupingText = f_str_textoDesdeArchivoRecurso("res_metadata", "cnt_contrato_tiposervicio_id_tiposervicio")
 
         ' The subcontrols are loaded as plain Control, so s_enlazar is found by name. Each must
         ' expose a public s_enlazar that takes one Integer, the contract id.
-        Dim oMI1 As System.Reflection.MethodInfo = t_obj1.GetType().GetMethod("s_enlazar")
-        Dim oMI2 As System.Reflection.MethodInfo = t_obj2.GetType().GetMethod("s_enlazar")
+        Dim oMI_tiemposRespuesta As System.Reflection.MethodInfo = t_obj_tiemposRespuesta.GetType().GetMethod("s_enlazar")
+        Dim oMI_tiposServicio As System.Reflection.MethodInfo = t_obj_tiposServicio.GetType().GetMethod("s_enlazar")
 
         Try
-            oMI1.Invoke(t_obj1, New Object() {Me.a_int_idRegistroSeleccionado})
-            oMI2.Invoke(t_obj2, New Object() {Me.a_int_idRegistroSeleccionado})
+            oMI_tiemposRespuesta.Invoke(t_obj_tiemposRespuesta, New Object() {Me.a_int_idRegistroSeleccionado})
+            oMI_tiposServicio.Invoke(t_obj_tiposServicio, New Object() {Me.a_int_idRegistroSeleccionado})
         Catch t_ex As Exception
             ' Invoke wraps the subcontrol's exception in a TargetInvocationException, so the inner
             ' exception is rethrown to keep its message.

@@ -20,12 +20,12 @@ Partial Class controles_cnt_inc_pagos
     End Sub
 
     Protected Sub bti_nuevo_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles bti_nuevo.Click
-        s_propiedadesPopoup(True)
+        s_propiedadesPopup(True)
     End Sub
 
     Protected Sub bti_editar_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles bti_editar.Click
         If gri_pagos.a_int_valorSeleccionado > 0 Then
-            s_propiedadesPopoup(False)
+            s_propiedadesPopup(False)
         End If
     End Sub
 
@@ -46,7 +46,7 @@ Partial Class controles_cnt_inc_pagos
     ''' The popup parameter is the contract id alone for a new payment. For an edit it is
     ''' "contract|payment", for example "12|7".
     ''' </summary>
-    Private Sub s_propiedadesPopoup(ByVal p_bol_nuevo As Boolean)
+    Private Sub s_propiedadesPopup(ByVal p_bol_nuevo As Boolean)
         CType(Me.Page, FormularioASPX).popup.a_bol_mostrarSAMM = False
         CType(Me.Page, FormularioASPX).popup.a_str_control = "cnt/pop_contratoPagos.ascx"
         CType(Me.Page, FormularioASPX).popup.a_str_titulo = Resources.res_etiquetas_cnt.pop_contratoPagos

@@ -22,11 +22,11 @@ Partial Class controles_cnt_inc_repuestos
         End If
     End Sub
     Protected Sub bti_nuevo_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles bti_nuevo.Click
-        s_propiedadesPopoup(True)
+        s_propiedadesPopup(True)
     End Sub
     Protected Sub bti_editar_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles bti_editar.Click
         If gri_repuestos.a_int_valorSeleccionado > 0 Then
-            s_propiedadesPopoup(False)
+            s_propiedadesPopup(False)
         End If
     End Sub
 #End Region
@@ -52,7 +52,7 @@ Partial Class controles_cnt_inc_repuestos
         gri_repuestos.s_enlazar(dtt_tabla, False)
     End Sub
 
-    Private Sub s_propiedadesPopoup(ByVal p_bol_nuevo As Boolean)
+    Private Sub s_propiedadesPopup(ByVal p_bol_nuevo As Boolean)
         CType(Page, FormularioASPX).popup.a_bol_mostrarSAMM = False
         CType(Page, FormularioASPX).popup.a_str_control = "cnt/pop_contratoRepuesto.ascx"
         CType(Page, FormularioASPX).popup.a_str_titulo = Resources.res_etiquetas_cnt.pop_contratoRepuesto

@@ -21,11 +21,11 @@ Partial Class controles_cnt_inc_tiemposRespuesta
         End If
     End Sub
     Protected Sub bti_nuevo_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles bti_nuevo.Click
-        s_propiedadesPopoup(True)
+        s_propiedadesPopup(True)
     End Sub
     Protected Sub bti_editar_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles bti_editar.Click
         If gri_repuestos.a_int_valorSeleccionado > 0 Then
-            s_propiedadesPopoup(False)
+            s_propiedadesPopup(False)
         End If
     End Sub
 #End Region
@@ -49,7 +49,7 @@ Partial Class controles_cnt_inc_tiemposRespuesta
         gri_repuestos.s_enlazar(dtt_tabla, False)
     End Sub
 
-    Private Sub s_propiedadesPopoup(ByVal p_bol_nuevo As Boolean)
+    Private Sub s_propiedadesPopup(ByVal p_bol_nuevo As Boolean)
         CType(Page, FormularioASPX).popup.a_bol_mostrarSAMM = False
         CType(Page, FormularioASPX).popup.a_str_control = "cnt/pop_tiempoRespuesta.ascx"
         CType(Page, FormularioASPX).popup.a_str_titulo = Resources.res_etiquetas_cnt.pop_tiempoRespuesta
@@ -67,9 +67,9 @@ Partial Class controles_cnt_inc_tiemposRespuesta
     ''' rebound.
     ''' </summary>
     Private Sub s_eliminar()
-        Dim rep = New samm_datos.cnt_tiempoRespuesta(gri_repuestos.a_int_valorSeleccionado, samm_web.web.f_int_usuarioActual())
-        rep.a_bol_active = False
-        rep.f_strActivar(Nothing)
+        Dim tiempoRespuesta = New samm_datos.cnt_tiempoRespuesta(gri_repuestos.a_int_valorSeleccionado, samm_web.web.f_int_usuarioActual())
+        tiempoRespuesta.a_bol_active = False
+        tiempoRespuesta.f_strActivar(Nothing)
 
         s_enlazar(a_int_idRegistro)
     End Sub

@@ -19,12 +19,12 @@ Partial Class controles_cnt_inc_tiposServicio
     End Sub
 
     Protected Sub bti_nuevo_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles bti_nuevo.Click
-        s_propiedadesPopoup(True)
+        s_propiedadesPopup(True)
     End Sub
 
     Protected Sub bti_editar_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles bti_editar.Click
         If gri_repuestos.a_int_valorSeleccionado > 0 Then
-            s_propiedadesPopoup(False)
+            s_propiedadesPopup(False)
         End If
     End Sub
 
@@ -51,7 +51,7 @@ Partial Class controles_cnt_inc_tiposServicio
     ''' A new entry passes just the contract id. An edit appends the selected row id after a pipe,
     ''' for example "12|7".
     ''' </summary>
-    Private Sub s_propiedadesPopoup(ByVal p_bol_nuevo As Boolean)
+    Private Sub s_propiedadesPopup(ByVal p_bol_nuevo As Boolean)
 
         CType(Page, samm_web.FormularioASPX).popup.a_bol_mostrarSAMM = False
         CType(Page, samm_web.FormularioASPX).popup.a_str_control = "cnt/pop_contratoServicio.ascx"

@@ -123,12 +123,12 @@ Partial Class controles_cnt_inc_visitas
         Return p_str_filtro
     End Function
     Protected Sub bti_nuevo_Click(ByVal sender As Object, ByVal e As ImageClickEventArgs) Handles bti_nuevo.Click
-        s_propiedadesPopoup("cnt/pop_crearVisita.ascx", f_str_textoDesdeArchivoRecurso("res_etiquetas_cnt", "pop_crearVisita"), a_int_idRegistro)
+        s_propiedadesPopup("cnt/pop_crearVisita.ascx", f_str_textoDesdeArchivoRecurso("res_etiquetas_cnt", "pop_crearVisita"), a_int_idRegistro)
     End Sub
     ''' <summary>
     ''' The parameter is a String, so integer ids are converted when they are passed.
     ''' </summary>
-    Private Sub s_propiedadesPopoup(ByVal p_str_control As String, ByVal p_str_titulo As String, ByVal p_str_parametro As String)
+    Private Sub s_propiedadesPopup(ByVal p_str_control As String, ByVal p_str_titulo As String, ByVal p_str_parametro As String)
         CType(Page, FormularioASPX).popup.a_bol_mostrarSAMM = False
         CType(Page, FormularioASPX).popup.a_bol_abreDesdeTab = True
         CType(Page, FormularioASPX).popup.a_str_control = p_str_control
@@ -140,7 +140,7 @@ Partial Class controles_cnt_inc_visitas
     Protected Sub bti_eliminar_Click(ByVal sender As Object, ByVal e As ImageClickEventArgs) Handles bti_eliminar.Click
         ' The refresh that follows clears the grid selection, but the popup has already received
         ' the visit id.
-        s_propiedadesPopoup("cnt/pop_eliminarVisita.ascx", f_str_textoDesdeArchivoRecurso("res_etiquetas_cnt", "pop_eliminarVisita"), a_int_idVisita)
+        s_propiedadesPopup("cnt/pop_eliminarVisita.ascx", f_str_textoDesdeArchivoRecurso("res_etiquetas_cnt", "pop_eliminarVisita"), a_int_idVisita)
         s_actualizar()
     End Sub
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -163,7 +163,7 @@ Partial Class controles_cnt_inc_visitas
     Protected Sub bti_editar_Click(ByVal sender As Object, ByVal e As ImageClickEventArgs) Handles bti_editar.Click
         ' The edit popup opens only when a visit is selected.
         If a_int_idVisita > 0 Then
-            s_propiedadesPopoup("cnt/pop_detalleVisita.ascx", f_str_textoDesdeArchivoRecurso("res_etiquetas_cnt", "pop_detalleVisita"), a_int_idVisita)
+            s_propiedadesPopup("cnt/pop_detalleVisita.ascx", f_str_textoDesdeArchivoRecurso("res_etiquetas_cnt", "pop_detalleVisita"), a_int_idVisita)
         End If
         s_actualizar()
     End Sub

@@ -17,23 +17,23 @@ Partial Class controles_cnt_inc_informacionEquipos
     '********************************************** 
     'Propiedades del control
     '**********************************************
-    Private Property m_str_equiposYTemparos() As String
+    Private Property m_str_equiposYTemparios() As String
         Set(value As String)
             ' Kept in ViewState so the template choices survive postbacks. The format is
             ' "id_equipo|id1,id2-id_equipo|id3": entries are separated by "-", and the template
             ' ids by ",".
-            ViewState("m_str_equiposYTemparos") = value
+            ViewState("m_str_equiposYTemparios") = value
         End Set
         Get
-            Return CType(ViewState("m_str_equiposYTemparos"), String)
+            Return CType(ViewState("m_str_equiposYTemparios"), String)
         End Get
     End Property
-    Private Property m_str_id_contratoVisita() As Integer
+    Private Property m_int_id_contratoVisita() As Integer
         Set(value As Integer)
-            ViewState("m_str_id_contratoVisita") = value
+            ViewState("m_int_id_contratoVisita") = value
         End Set
         Get
-            Return CType(ViewState("m_str_id_contratoVisita"), Integer)
+            Return CType(ViewState("m_int_id_contratoVisita"), Integer)
         End Get
     End Property
 
@@ -79,7 +79,7 @@ Partial Class controles_cnt_inc_informacionEquipos
 
         ' The registration id doubles as the contract visit id for the popup parameter and the
         ' visit-date lookup.
-        m_str_id_contratoVisita = a_int_idRegistro
+        m_int_id_contratoVisita = a_int_idRegistro
 
         ' The affiliation's equipment ids form the IN list. The column aliases match the names the
         ' grid binds to.
@@ -126,8 +126,8 @@ Partial Class controles_cnt_inc_informacionEquipos
                 s_editarEquiposYTemparios(l_dri_temp("id_equipo") & "|" & l_afi.a_int_idTempario.ToString)
             End If
 
-            If m_str_equiposYTemparos IsNot Nothing AndAlso m_str_equiposYTemparos <> "" Then
-                For Each l_str_equipo As String In m_str_equiposYTemparos.Split("-"c)
+            If m_str_equiposYTemparios IsNot Nothing AndAlso m_str_equiposYTemparios <> "" Then
+                For Each l_str_equipo As String In m_str_equiposYTemparios.Split("-"c)
                     If l_str_equipo.Contains("|") Then
                         If l_dri_temp("id_equipo") = l_str_equipo.Split("|"c)(0) Then
                             If l_str_equipo.Split("|"c)(1) <> "" Then
@@ -236,7 +236,7 @@ Partial Class controles_cnt_inc_informacionEquipos
     ''' Procedimiento que guarda la información suministrada desde la grilla
     ''' </summary>
     Private Sub s_guardar()
-        Dim l_dbl_promedio As Double
+        Dim l_dbl_horometro As Double
         Dim l_equ_equipo As equ_equipo
         Dim l_fec_control As fechaAvanzada
         Dim l_int_usuarioActual As Integer = web.f_int_usuarioActual
@@ -255,14 +255,14 @@ Partial Class controles_cnt_inc_informacionEquipos
                 ' IIf evaluates both branches, so the textbox text is always read even when
                 ' hidden. A hidden textbox contributes 0. The text is converted to Double
                 ' implicitly using the current culture.
-                l_dbl_promedio = IIf(DirectCast(l_row.FindControl("txt_horometro"), TextBox).Visible, DirectCast(l_row.FindControl("txt_horometro"), TextBox).Text, 0)
+                l_dbl_horometro = IIf(DirectCast(l_row.FindControl("txt_horometro"), TextBox).Visible, DirectCast(l_row.FindControl("txt_horometro"), TextBox).Text, 0)
 
-                l_str_temporario = Equipo.f_str_horometroValido(l_dbl_promedio, l_equ_equipo.a_int_id, l_fec_control.FechaSeleccionada)
+                l_str_temporario = Equipo.f_str_horometroValido(l_dbl_horometro, l_equ_equipo.a_int_id, l_fec_control.FechaSeleccionada)
 
                 ' Only equipment with a valid reading is updated and gets a movement record. The
                 ' rest are reported and left unchanged.
                 If l_str_temporario = "" Then
-                    l_equ_equipo.a_dbl_horometroActual = l_dbl_promedio
+                    l_equ_equipo.a_dbl_horometroActual = l_dbl_horometro
                     ' When the date control is hidden, the equipment keeps its previous reading
                     ' date. That date is also written to the movement below.
                     If l_fec_control.Visible Then
@@ -315,7 +315,7 @@ Partial Class controles_cnt_inc_informacionEquipos
 
         l_pag_pagina.popup.a_str_control = "cnt/pop_temparios.ascx"
         l_pag_pagina.popup.a_str_titulo = web.f_str_textoDesdeArchivoRecurso("res_etiquetas_cat", "temparios")
-        l_pag_pagina.popup.a_str_parametro = l_str_cad & "|" & m_str_id_contratoVisita
+        l_pag_pagina.popup.a_str_parametro = l_str_cad & "|" & m_int_id_contratoVisita
         l_pag_pagina.popup.a_bol_visible = True
     End Sub
 
@@ -462,7 +462,7 @@ Partial Class controles_cnt_inc_informacionEquipos
                         Else
                             ' Without a date from the link, the contract visit's fecha_ff becomes
                             ' the reference date. If several rows match, the last one read wins.
-                            l_dtt_contrato = cnt_contratoDetalleVisita.f_dttcnt_contratoDetalleVisitas("active = 1 and id = " & m_str_id_contratoVisita & " ", "", "id,fecha_ff,id_contrato", web.f_str_empresaActual)
+                            l_dtt_contrato = cnt_contratoDetalleVisita.f_dttcnt_contratoDetalleVisitas("active = 1 and id = " & m_int_id_contratoVisita & " ", "", "id,fecha_ff,id_contrato", web.f_str_empresaActual)
                             If l_dtt_contrato.Rows.Count > 0 Then
                                 For Each l_dri_fecha As DataRow In l_dtt_contrato.Rows
                                     l_dat_ultimo = CDate(l_dri_fecha("fecha_ff"))
@@ -475,28 +475,28 @@ Partial Class controles_cnt_inc_informacionEquipos
                             If l_dat_ultimo = #1/1/1900# Then
                                 'Traer la fecha del último documento de trabajo generado en el equipo asociado al tempario
                                 Dim l_dtt_fechas As DataTable = doc_documento_ot.f_dttdoc_documento_otes("active = 1 and id_equipo = " & l_int_id_equipo & " and id in( select id_documento from [view_doc_documento_catalogo_tempario] )", "doc_Documento_ot_fechaCierre_ff desc", "Top 1 doc_Documento_ot_fechaCierre_ff ", web.f_str_empresaActual)
-                                Dim l_dtt_guardar As DataTable = equ_equipo.f_dttequ_equipos("active = 1 and id = " & l_dri_fila("id_equipo") & " and fechaPuestaMarcha_fh is not null ", "", "id,fechaPuestaMarcha_fh", web.f_str_empresaActual)
+                                Dim l_dtt_puestaMarcha As DataTable = equ_equipo.f_dttequ_equipos("active = 1 and id = " & l_dri_fila("id_equipo") & " and fechaPuestaMarcha_fh is not null ", "", "id,fechaPuestaMarcha_fh", web.f_str_empresaActual)
 
                                 ' The most recent closure of a work order tied to a template is
                                 ' preferred. The equipment's start-up date is used only when that
                                 ' closure is missing.
                                 If l_dtt_fechas.Rows.Count > 0 Then
 
-                                    For Each l_dri_horasEquipo As DataRow In l_dtt_fechas.Rows
-                                        l_dat_trabajoEfectuado = CDate(l_dri_horasEquipo("doc_Documento_ot_fechaCierre_ff"))
+                                    For Each l_dri_fechaCierre As DataRow In l_dtt_fechas.Rows
+                                        l_dat_trabajoEfectuado = CDate(l_dri_fechaCierre("doc_Documento_ot_fechaCierre_ff"))
                                     Next
 
                                     If l_dat_trabajoEfectuado <> #1/1/1900# Then
                                         l_dri_fila("ultimo") = l_dat_trabajoEfectuado
                                     Else
-                                        For Each l_dri_puestaenmarcha As DataRow In l_dtt_guardar.Rows
+                                        For Each l_dri_puestaenmarcha As DataRow In l_dtt_puestaMarcha.Rows
                                             l_dat_puestaMarcha = CDate(l_dri_puestaenmarcha("fechaPuestaMarcha_fh"))
                                         Next
                                         l_dri_fila("ultimo") = l_dat_puestaMarcha
                                     End If
-                                ElseIf l_dtt_guardar.Rows.Count > 0 Then
+                                ElseIf l_dtt_puestaMarcha.Rows.Count > 0 Then
 
-                                    For Each l_dri_puestaenmarcha As DataRow In l_dtt_guardar.Rows
+                                    For Each l_dri_puestaenmarcha As DataRow In l_dtt_puestaMarcha.Rows
                                         l_dat_puestaMarcha = CDate(l_dri_puestaenmarcha("fechaPuestaMarcha_fh"))
                                     Next
 
@@ -569,12 +569,12 @@ Partial Class controles_cnt_inc_informacionEquipos
         Dim l_str_filtro As String = ""
 
         ' The first entry for this control starts the list on its own.
-        If m_str_equiposYTemparos Is Nothing Then
+        If m_str_equiposYTemparios Is Nothing Then
             l_str_filtro = "-" & p_str
         Else
             Dim l_bol_existe As Boolean = False
 
-            For Each l_str_equipo As String In m_str_equiposYTemparos.Split("-"c)
+            For Each l_str_equipo As String In m_str_equiposYTemparios.Split("-"c)
                 ' Entries are keyed by the equipment id before "|". A matching entry is replaced
                 ' in place, keeping its position. All other entries are copied unchanged.
                 If l_str_equipo.Split("|"c)(0) = p_str.Split("|"c)(0) Then
@@ -592,7 +592,7 @@ Partial Class controles_cnt_inc_informacionEquipos
 
         ' Each entry was prefixed with "-", so the first character is dropped. With stored "5|1,2"
         ' and p_str "7|3", the result is "5|1,2-7|3". With p_str "5|4" instead, it becomes "5|4".
-        m_str_equiposYTemparos = l_str_filtro.Substring(1)
+        m_str_equiposYTemparios = l_str_filtro.Substring(1)
 
     End Sub
 

@@ -53,7 +53,7 @@ Partial Public Class controles_cnt_pop_cargarVisitas
     ''' <summary>
     ''' Taken when the control is created, once per request.
     ''' </summary>
-    Private t_datt_fechaactual As Date = Now
+    Private t_dat_fechaActual As Date = Now
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
