@@ -109,8 +109,8 @@ Partial Class controles_cnt_inc_visitas
             p_str_filtro &= " and [id_catalogo.tempario]=" & bus_tempario.ValorSeleccionado
         End If
 
-        ' The filter depends on the selected index, not on the item values. The item order at
-        ' 142–144 must stay all, manual, automatic.
+        ' The filter depends on the selected index, not on the item values. The item order in
+        ' s_enlazar must stay all, manual, automatic.
         Select Case rbl_modo.SelectedIndex
             Case 0
                 p_str_filtro &= " and  1=1"
