@@ -479,7 +479,6 @@ Partial Class controles_cnt_pop_detalleVisita
         Dim l_obj_tercero As samm_datos.ter_tercero
         Dim l_obj_sucursal As samm_datos.ter_sucursal
         Dim l_obj_cntEquipo As New samm_datos.cnt_contratoEquipo(p_obj_visita.a_int_id_contratoEquipo, web.f_int_usuarioActual)
-        Dim l_obj_contrato As New samm_datos.cnt_contrato(l_obj_cntEquipo.a_int_id_contrato, web.f_int_usuarioActual)
         l_obj_equipo = New samm_datos.equ_equipo(l_obj_cntEquipo.a_int_id_equipo, web.f_int_usuarioActual)
         lbl_equipo.Text = l_obj_equipo.a_str_equipo_serial
         l_obj_catalogoEquipo = New samm_datos.cat_catalogo(l_obj_equipo.a_int_id_catalogo_equipo, web.f_int_usuarioActual)
@@ -609,7 +608,6 @@ Partial Class controles_cnt_pop_detalleVisita
         Dim l_obj_cntEquipo As New samm_datos.cnt_contratoEquipo(p_obj_visita.a_int_id_contratoEquipo, web.f_int_usuarioActual)
         Dim l_obj_equipo As New samm_datos.equ_equipo(l_obj_cntEquipo.a_int_id_equipo, web.f_int_usuarioActual)
         Dim l_obj_cntVisita As New samm_datos.cnt_contratoDetalleVisita(p_obj_visita.a_int_id_contratoDetalleVisita, web.f_int_usuarioActual)
-        Dim l_obj_contrato As New samm_datos.cnt_contrato(l_obj_cntEquipo.a_int_id_contrato, web.f_int_usuarioActual)
         lbl_ajustarManuales.Text = web.f_str_textoDesdeArchivoRecurso("res_etiquetas_cnt", "ajustarManuales")
         rbl_ajustarManuales.Items.Item(0).Text = web.f_str_textoDesdeArchivoRecurso("res_etiquetas_cnt", "ajustarPorHorometro")
         rbl_ajustarManuales.Items.Item(1).Text = web.f_str_textoDesdeArchivoRecurso("res_etiquetas_cnt", "ajustarPorFecha")

@@ -152,8 +152,6 @@ Partial Class controles_cnt_pop_temparios
                                     Else
                                         row("fechaman") = fechaGeneracionContrato.AddDays(-row("periodoDias"))
                                     End If
-
-                                    fechaPuestaMarcha = New capadatos.samm_datos.equ_equipo(a_int_idEquipo, -1).a_dat_fechaPuestaMarcha_fh
                                 End If
                             End If
                         End If

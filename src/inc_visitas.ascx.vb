@@ -168,11 +168,9 @@ Partial Class controles_cnt_inc_visitas
         s_actualizar()
     End Sub
     Private Function f_str_campos() As String
-        Dim p_str_campos As String
         ' Work order fields come back blank when the document number is 0. The alias id_ot is read
         ' by RowDataBound.
-        p_str_campos = "id,fecha_ff,case when doc_documento_ot_documento_numero=0 then '' else doc_documento_ot_prefijo end as doc_documento_prefijo,case when doc_documento_ot_documento_numero=0 then '' else CONVERT (VARCHAR(50), doc_documento_ot_documento_numero,128) end as doc_documento_documento_numero,dbo.f_horometrovisita(id) as horometro,case when doc_documento_ot_documento_numero=0 then '' else dbo.f_horometroservicio([id_documento.ot]) end as horometroOT,cnt_contratoequipo_id_equipo,[cat_catalogo.tempario_catalogo.tempario] as tempario, [id_catalogo.tempario] as id_tempario,[id_documento.ot] as id_ot,(select ter_tercero_proveedor_tercero from view_cnt_configContrato where id_contratoEquipo = view_cnt_visitaFija.id_contratoEquipo and [id_catalogo.tempario]=view_cnt_visitaFija.[id_catalogo.tempario]) as ProveedorConfigContrato,(select ter_tercero_servicio_tercero from view_cnt_contrato where id = view_cnt_visitaFija.cnt_contratoEquipo_id_contrato) as ProveedorContrato"
-        Return p_str_campos
+        Return "id,fecha_ff,case when doc_documento_ot_documento_numero=0 then '' else doc_documento_ot_prefijo end as doc_documento_prefijo,case when doc_documento_ot_documento_numero=0 then '' else CONVERT (VARCHAR(50), doc_documento_ot_documento_numero,128) end as doc_documento_documento_numero,dbo.f_horometrovisita(id) as horometro,case when doc_documento_ot_documento_numero=0 then '' else dbo.f_horometroservicio([id_documento.ot]) end as horometroOT,cnt_contratoequipo_id_equipo,[cat_catalogo.tempario_catalogo.tempario] as tempario, [id_catalogo.tempario] as id_tempario,[id_documento.ot] as id_ot,(select ter_tercero_proveedor_tercero from view_cnt_configContrato where id_contratoEquipo = view_cnt_visitaFija.id_contratoEquipo and [id_catalogo.tempario]=view_cnt_visitaFija.[id_catalogo.tempario]) as ProveedorConfigContrato,(select ter_tercero_servicio_tercero from view_cnt_contrato where id = view_cnt_visitaFija.cnt_contratoEquipo_id_contrato) as ProveedorContrato"
     End Function
     Public Function f_dtt_enlazarGrilla() As DataTable
         Dim p_str_filtro As String = f_str_filtro()

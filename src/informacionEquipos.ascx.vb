@@ -415,7 +415,6 @@ Partial Class controles_cnt_inc_informacionEquipos
     Private Function f_dtt_tempariosXEquipo() As DataTable
         Dim l_dtt_temporario As New DataTable
         Dim l_dri_fila As DataRow
-        Dim l_dtt_retorno As DataTable
         Dim l_lnk_id As LinkButton
         Dim l_str_temparios As String = ""
         Dim l_dat_ultimo As Date
@@ -523,7 +522,6 @@ Partial Class controles_cnt_inc_informacionEquipos
                                     ' is applied.
                                     l_dri_fila("ultimo") = l_dat_ultimo.AddDays(-l_dri_fila("periodoDias"))
                                 End If
-                                Dim l_dat_fechaEquipo As Date = New equ_equipo(l_int_id_equipo, -1).a_dat_fechaPuestaMarcha_fh
                             End If
                         End If
 
@@ -536,9 +534,7 @@ Partial Class controles_cnt_inc_informacionEquipos
 
         ' Rows are passed to visit generation ordered by hour period, then day period, longest
         ' first.
-        l_dtt_retorno = New DataView(l_dtt_temporario, "", "periodoHoras DESC,periododias DESC", DataViewRowState.CurrentRows).ToTable
-
-        Return l_dtt_retorno
+        Return New DataView(l_dtt_temporario, "", "periodoHoras DESC,periododias DESC", DataViewRowState.CurrentRows).ToTable
     End Function
 
     ''' <summary>
