@@ -17,11 +17,11 @@ Partial Class controles_cnt_pop_detalleProgramacion
     End Sub
 
     Private Sub s_enlazarGrilla(ByVal p_str_datos As String)
-        Dim p_dts_datos As DataSet = ConvertXMLToDataSet(p_str_datos)
-        If p_dts_datos.Tables.Count > 0 Then
+        Dim dts_datos As DataSet = ConvertXMLToDataSet(p_str_datos)
+        If dts_datos.Tables.Count > 0 Then
             ' Keeps only rows whose motivo is not 'ok', so the grid lists failures. Requires a
             ' motivo column.
-            p_dts_datos.Tables(0).DefaultView.RowFilter = "motivo <> 'ok'"
+            dts_datos.Tables(0).DefaultView.RowFilter = "motivo <> 'ok'"
             For Each dcf As DataControlField In grd_programacion.Columns
                 With dcf
                     If .HeaderText.Contains(",") Then
@@ -30,7 +30,7 @@ Partial Class controles_cnt_pop_detalleProgramacion
                 End With
             Next
             ' ToTable copies just the filtered rows for binding.
-            grd_programacion.DataSource = p_dts_datos.Tables(0).DefaultView.ToTable
+            grd_programacion.DataSource = dts_datos.Tables(0).DefaultView.ToTable
             grd_programacion.DataBind()
         End If
     End Sub

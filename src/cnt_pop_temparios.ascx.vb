@@ -47,16 +47,16 @@ Partial Class controles_cnt_pop_temparios
             a_int_idEquipo = CInt(p_str.Split("|")(0))
             p_str = p_str.Split("|")(1)
 
-            Dim p_dtt_temparios As DataTable
+            Dim dtt_temparios As DataTable
             Dim str_temparios As String = f_str_tempariosXEquipo(a_int_idEquipo, f_str_empresaActual("cat_catalogo.tempario"), f_int_usuarioActual(), True)
             If str_temparios = "" Then
-                p_dtt_temparios = New DataTable
+                dtt_temparios = New DataTable
             Else
                 ' ultimo flags cyclic day-only tasks and esHora flags cyclic hour-based ones. The
                 ' ot column packs the latest work order that has a technical report as "id|prefix
                 ' - number|hour meter|date". With no such order it defaults to '|||', so splitting
                 ' on "|" always gives four fields.
-                p_dtt_temparios = capadatos.samm_datos.cat_catalogo_tempario.f_dttcat_catalogo_temparios("id in (" + str_temparios + ")", "", "id,[catalogo.tempario] as tempario,periodoDias, periodoHoras,proyectar," &
+                dtt_temparios = capadatos.samm_datos.cat_catalogo_tempario.f_dttcat_catalogo_temparios("id in (" + str_temparios + ")", "", "id,[catalogo.tempario] as tempario,periodoDias, periodoHoras,proyectar," &
                                                                                                           "case when proyectar=1 and periododias>0 and periodohoras=0 and esciclico=1 then'true' else 'false' end    as  ultimo," &
                                                                                                           "cast (0 as smalldatetime)  as fechaman, " &
                                                                                                           "case when proyectar=1 and periodohoras>0 and esciclico=1 then 'true' else 'false' end esHora, " &
@@ -73,14 +73,14 @@ Partial Class controles_cnt_pop_temparios
                 i = p_str.Split(","c).Length
             End If
             Dim encontrado As Boolean = False
-            Dim p_dtt_equipos As DataTable = capadatos.samm_datos.equ_equipo.f_dttequ_equipos("id = " + a_int_idEquipo.ToString, "", "id,[cat_catalogo.equipo_manejaHorometro] manejaHorometro, promedioHoras", f_str_empresaActual())
-            For Each row As DataRow In p_dtt_temparios.Rows
+            Dim dtt_equipos As DataTable = capadatos.samm_datos.equ_equipo.f_dttequ_equipos("id = " + a_int_idEquipo.ToString, "", "id,[cat_catalogo.equipo_manejaHorometro] manejaHorometro, promedioHoras", f_str_empresaActual())
+            For Each row As DataRow In dtt_temparios.Rows
 
                 If row("periodoDias") > 0 And row("periodoHoras") > 0 Then
                     Dim motivoCambioPeriodo As String = ""
                     ' Only the motivoCambioPeriodo output is used. Requires the equipment row to
                     ' exist.
-                    samm_logica.Contrato.f_dbl_calcularPeriodo(p_dtt_equipos.Rows(0)("manejaHorometro"), row("periodoDias"), row("periodoHoras"), p_dtt_equipos.Rows(0)("promedioHoras"), motivoCambioPeriodo)
+                    samm_logica.Contrato.f_dbl_calcularPeriodo(dtt_equipos.Rows(0)("manejaHorometro"), row("periodoDias"), row("periodoHoras"), dtt_equipos.Rows(0)("promedioHoras"), motivoCambioPeriodo)
                     If motivoCambioPeriodo = "periodohoras" Then
                         row("ultimo") = "false"
                         row("esHora") = "true"
@@ -110,12 +110,12 @@ Partial Class controles_cnt_pop_temparios
                                 Dim fechaPuestaMarcha As Date
                                 If fechaGeneracionContrato = #1/1/1900# Then
 
-                                    Dim p_dtt_ot As DataTable = capadatos.samm_datos.doc_documento_ot.f_dttdoc_documento_otes("active = 1 and id_equipo = " + a_int_idEquipo.ToString + " and id in( select id_documento from [view_doc_documento_catalogo_tempario] )", "doc_Documento_ot_fechaCierre_ff desc", "Top 1 doc_Documento_ot_fechaCierre_ff ", f_str_empresaActual())
-                                    Dim p_dtt_equipos_puesta_marcha As DataTable = capadatos.samm_datos.equ_equipo.f_dttequ_equipos("active = 1 and id = " + a_int_idEquipo.ToString + " and fechaPuestaMarcha_fh is not null ", "", "id,fechaPuestaMarcha_fh", f_str_empresaActual())
-                                    If p_dtt_ot.Rows.Count > 0 Then
+                                    Dim dtt_ot As DataTable = capadatos.samm_datos.doc_documento_ot.f_dttdoc_documento_otes("active = 1 and id_equipo = " + a_int_idEquipo.ToString + " and id in( select id_documento from [view_doc_documento_catalogo_tempario] )", "doc_Documento_ot_fechaCierre_ff desc", "Top 1 doc_Documento_ot_fechaCierre_ff ", f_str_empresaActual())
+                                    Dim dtt_equipos_puesta_marcha As DataTable = capadatos.samm_datos.equ_equipo.f_dttequ_equipos("active = 1 and id = " + a_int_idEquipo.ToString + " and fechaPuestaMarcha_fh is not null ", "", "id,fechaPuestaMarcha_fh", f_str_empresaActual())
+                                    If dtt_ot.Rows.Count > 0 Then
                                         ' The query returns at most one row, so the loop just
                                         ' takes it.
-                                        For Each r_row As DataRow In p_dtt_ot.Rows
+                                        For Each r_row As DataRow In dtt_ot.Rows
                                             fechaUltimoMantenimiento = r_row("doc_Documento_ot_fechaCierre_ff")
                                         Next
 
@@ -125,27 +125,27 @@ Partial Class controles_cnt_pop_temparios
                                         If Not fechaUltimoMantenimiento = #1/1/1900# Then
                                             row("fechaman") = fechaUltimoMantenimiento
                                         Else
-                                            For Each r_row As DataRow In p_dtt_equipos_puesta_marcha.Rows
+                                            For Each r_row As DataRow In dtt_equipos_puesta_marcha.Rows
                                                 fechaPuestaMarcha = r_row("fechaPuestaMarcha_fh")
                                             Next
                                             row("fechaman") = fechaPuestaMarcha
                                         End If
-                                    ElseIf p_dtt_equipos_puesta_marcha.Rows.Count > 0 Then
-                                        For Each r_row As DataRow In p_dtt_equipos_puesta_marcha.Rows
+                                    ElseIf dtt_equipos_puesta_marcha.Rows.Count > 0 Then
+                                        For Each r_row As DataRow In dtt_equipos_puesta_marcha.Rows
                                             fechaPuestaMarcha = r_row("fechaPuestaMarcha_fh")
                                         Next
                                         row("fechaman") = fechaPuestaMarcha
                                     End If
                                 Else
-                                    Dim p_dtt_ot As DataTable = capadatos.samm_datos.doc_documento_ot.f_dttdoc_documento_otes("active = 1 and id_equipo = " + a_int_idEquipo.ToString + " and id in( select id_documento from [view_doc_documento_catalogo_tempario] )", "doc_Documento_ot_fechaCierre_ff desc", "Top 1 doc_Documento_ot_fechaCierre_ff ", f_str_empresaActual())
-                                    If p_dtt_ot.Rows.Count > 0 Then
-                                        Dim fechaUltimoMantenimientoCalculada As Date = CDate(p_dtt_ot.Rows(0)("doc_Documento_ot_fechaCierre_ff"))
+                                    Dim dtt_ot As DataTable = capadatos.samm_datos.doc_documento_ot.f_dttdoc_documento_otes("active = 1 and id_equipo = " + a_int_idEquipo.ToString + " and id in( select id_documento from [view_doc_documento_catalogo_tempario] )", "doc_Documento_ot_fechaCierre_ff desc", "Top 1 doc_Documento_ot_fechaCierre_ff ", f_str_empresaActual())
+                                    If dtt_ot.Rows.Count > 0 Then
+                                        Dim fechaUltimoMantenimientoCalculada As Date = CDate(dtt_ot.Rows(0)("doc_Documento_ot_fechaCierre_ff"))
                                         ' Back-dates from the contract when the last order is too
                                         ' old, so the next service falls due on the contract date.
                                         ' Example: contract day 100, period 30, last order day 60.
                                         ' Since 60+30 < 100, fechaman becomes day 70.
                                         If fechaUltimoMantenimientoCalculada.AddDays(row("periodoDias")) > fechaGeneracionContrato Then
-                                            row("fechaman") = p_dtt_ot.Rows(0)("doc_Documento_ot_fechaCierre_ff")
+                                            row("fechaman") = dtt_ot.Rows(0)("doc_Documento_ot_fechaCierre_ff")
                                         Else
                                             row("fechaman") = fechaGeneracionContrato.AddDays(-row("periodoDias"))
                                         End If
@@ -160,7 +160,7 @@ Partial Class controles_cnt_pop_temparios
                 row("proyectar") = encontrado
             Next
             ' Shows selected over available, for example "tempario: 2/5".
-            lbl_total.Text = Resources.res_metadata.cat_catalogo_tempario_catalogo_tempario + ": " + i.ToString + "/" + p_dtt_temparios.Rows.Count.ToString
+            lbl_total.Text = Resources.res_metadata.cat_catalogo_tempario_catalogo_tempario + ": " + i.ToString + "/" + dtt_temparios.Rows.Count.ToString
             For Each dcf As DataControlField In grd_tempario.Columns
                 ' A header of the form "file,key" is a resource lookup. Once translated, a header
                 ' without a comma is left alone on later calls.
@@ -168,7 +168,7 @@ Partial Class controles_cnt_pop_temparios
                     dcf.HeaderText = samcore.Aplicacion.f_str_textoRecurso(dcf.HeaderText.Split(","c)(0), dcf.HeaderText.Split(","c)(1))
                 End If
             Next
-            grd_tempario.DataSource = p_dtt_temparios
+            grd_tempario.DataSource = dtt_temparios
             grd_tempario.DataBind()
         End If
 
@@ -250,11 +250,11 @@ Partial Class controles_cnt_pop_temparios
             Return str
         End If
         ' Requires at least one work order subtype and uses the first returned.
-        Dim p_dtt As DataTable = capadatos.samm_datos.doc_subtipoDocumento.f_dttdoc_subtipoDocumentos("id_tipodocumento = " & capadatos.samm_datos.doc_subtipoDocumento.SubtipoDocumento.TipoDocumentoOT, "", "top 1 id, prefijo", f_str_empresaActual)
+        Dim dtt_subtipo As DataTable = capadatos.samm_datos.doc_subtipoDocumento.f_dttdoc_subtipoDocumentos("id_tipodocumento = " & capadatos.samm_datos.doc_subtipoDocumento.SubtipoDocumento.TipoDocumentoOT, "", "top 1 id, prefijo", f_str_empresaActual)
         Dim obj_ot As New capadatos.samm_datos.doc_documento_ot(f_int_usuarioActual)
 
-        obj_ot.a_int_id_subtipoDocumento = CInt(p_dtt.Rows(0)("id"))
-        obj_ot.a_str_prefijo = CStr(p_dtt.Rows(0)("prefijo"))
+        obj_ot.a_int_id_subtipoDocumento = CInt(dtt_subtipo.Rows(0)("id"))
+        obj_ot.a_str_prefijo = CStr(dtt_subtipo.Rows(0)("prefijo"))
         obj_ot.a_dat_fecha_fh = p_dat_fecha
         obj_ot.a_int_id_equipo = a_int_idEquipo
         obj_ot.a_int_id_sucursal = obj_equipo.a_int_id_sucursal
@@ -267,11 +267,11 @@ Partial Class controles_cnt_pop_temparios
         End If
 
         Dim obsEncabezadoOT As String = "Generado desde la planeacion de proyeccion del tempario"
-        Dim p_lst_id_tempario As New ArrayList
-        Dim p_lst_id_tercero As New ArrayList
-        Dim p_lst_id_documento As New ArrayList
-        p_lst_id_documento.Add(obj_ot.a_int_id)
-        p_lst_id_tercero.Add(f_int_usuarioActual)
+        Dim lst_id_tempario As New ArrayList
+        Dim lst_id_tercero As New ArrayList
+        Dim lst_id_documento As New ArrayList
+        lst_id_documento.Add(obj_ot.a_int_id)
+        lst_id_tercero.Add(f_int_usuarioActual)
         Dim obj As New capadatos.samm_datos.doc_documento_catalogo_tempario(f_int_usuarioActual)
 
         obj.a_int_id_catalogo_tempario = p_int_idTempario
@@ -285,11 +285,11 @@ Partial Class controles_cnt_pop_temparios
 
             Dim dtt_tempario As DataTable = capadatos.samm_datos.cat_detalleTempario.f_dttcat_detalleTemparios("[id_catalogo.tempario] = " + p_int_idTempario.ToString + " and active = 1", "", "id_catalogo", f_str_empresaActual)
             ' The technical report lists the task's active detail catalog items.
-            p_lst_id_tempario = New ArrayList(f_strV_crearLista(samm_logica.Miscelanea.f_str_campoToComas(dtt_tempario, "id_catalogo", ",")))
+            lst_id_tempario = New ArrayList(f_strV_crearLista(samm_logica.Miscelanea.f_str_campoToComas(dtt_tempario, "id_catalogo", ",")))
 
         Dim diario As IDiarioTecnico = samcore.FabricaDiarioTecnico.f_obj_obtenerDiario(f_int_usuarioActual, f_str_empresaActual, f_str_licencia(True))
         ' Success is signalled as "ok|reportId". Any other text is returned as the error.
-        str = diario.f_str_crearReporteTecnico(p_lst_id_documento, p_lst_id_tempario, p_lst_id_tercero, p_dat_fecha, p_dbl_horometro, obsEncabezadoOT, "", "", False, False, "", "", "", "", "")
+        str = diario.f_str_crearReporteTecnico(lst_id_documento, lst_id_tempario, lst_id_tercero, p_dat_fecha, p_dbl_horometro, obsEncabezadoOT, "", "", False, False, "", "", "", "", "")
         'exito el reportetecnico
         If str.StartsWith("ok|") Then
 

@@ -85,42 +85,42 @@ Partial Class controles_cnt_inc_visitas
         s_actualizar()
     End Sub
     Private Function f_str_filtro() As String
-        Dim p_str_filtro As String = "1=1"
+        Dim str_filtro As String = "1=1"
         If fec_fecha_ff.Texto <> "" Then
             ' The "dd/MM/yyyy" format and SQL style 103 must change together. Style 103 reads day
             ' first, so another format would swap day and month.
-            p_str_filtro &= " and [fecha_ff] >= convert(smalldatetime, '" & Format(fec_fecha_ff.FechaSeleccionada, "dd/MM/yyyy") & "',103)"
+            str_filtro &= " and [fecha_ff] >= convert(smalldatetime, '" & Format(fec_fecha_ff.FechaSeleccionada, "dd/MM/yyyy") & "',103)"
         End If
         If fec_fecha_ff_bus.Texto <> "" Then
             ' The upper date is moved one day forward so visits during the whole last day are
             ' kept. For example, an end date of 15/03 gives "< 16/03 00:00".
-            p_str_filtro &= " and [fecha_ff] < convert(smalldatetime, '" & Format(fec_fecha_ff_bus.FechaSeleccionada.AddDays(1), "dd/MM/yyyy") & "',103)"
+            str_filtro &= " and [fecha_ff] < convert(smalldatetime, '" & Format(fec_fecha_ff_bus.FechaSeleccionada.AddDays(1), "dd/MM/yyyy") & "',103)"
         End If
 
         If bus_equipo.ValorSeleccionado > 0 Then
-            p_str_filtro &= " and cnt_contratoequipo_id_equipo=" & bus_equipo.ValorSeleccionado
+            str_filtro &= " and cnt_contratoequipo_id_equipo=" & bus_equipo.ValorSeleccionado
         End If
 
         If bus_zona.ValorSeleccionado > 0 Then
-            p_str_filtro &= " and gen_zona_id=" & bus_zona.ValorSeleccionado
+            str_filtro &= " and gen_zona_id=" & bus_zona.ValorSeleccionado
         End If
 
         If bus_tempario.ValorSeleccionado > 0 Then
-            p_str_filtro &= " and [id_catalogo.tempario]=" & bus_tempario.ValorSeleccionado
+            str_filtro &= " and [id_catalogo.tempario]=" & bus_tempario.ValorSeleccionado
         End If
 
         ' The filter depends on the selected index, not on the item values. The item order in
         ' s_enlazar must stay all, manual, automatic.
         Select Case rbl_modo.SelectedIndex
             Case 0
-                p_str_filtro &= " and  1=1"
+                str_filtro &= " and  1=1"
             Case 1
-                p_str_filtro &= " and id_contratoDetalleVisita=0"
+                str_filtro &= " and id_contratoDetalleVisita=0"
             Case 2
-                p_str_filtro &= " and id_contratoDetalleVisita>0"
+                str_filtro &= " and id_contratoDetalleVisita>0"
         End Select
 
-        Return p_str_filtro
+        Return str_filtro
     End Function
     Protected Sub bti_nuevo_Click(ByVal sender As Object, ByVal e As ImageClickEventArgs) Handles bti_nuevo.Click
         s_propiedadesPopup("cnt/pop_crearVisita.ascx", f_str_textoDesdeArchivoRecurso("res_etiquetas_cnt", "pop_crearVisita"), a_int_idRegistro)
@@ -149,10 +149,10 @@ Partial Class controles_cnt_inc_visitas
         AddHandler CType(Page, FormularioASPX).popup.aceptar, AddressOf s_aceptarPopup
     End Sub
     Protected Sub s_aceptarPopup(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim p_str_control As String = CType(sender, popup).a_str_control
+        Dim str_control As String = CType(sender, popup).a_str_control
         ' The shared popup raises aceptar for every control it hosts. Only pop-ups under
         ' "cnt/pop_" refresh this grid.
-        If p_str_control.StartsWith("cnt/pop_") Then
+        If str_control.StartsWith("cnt/pop_") Then
             ' Clear the selection, since the accepted popup may have deleted or changed that
             ' visit.
             a_int_idVisita = 0
@@ -173,71 +173,71 @@ Partial Class controles_cnt_inc_visitas
         Return "id,fecha_ff,case when doc_documento_ot_documento_numero=0 then '' else doc_documento_ot_prefijo end as doc_documento_prefijo,case when doc_documento_ot_documento_numero=0 then '' else CONVERT (VARCHAR(50), doc_documento_ot_documento_numero,128) end as doc_documento_documento_numero,dbo.f_horometrovisita(id) as horometro,case when doc_documento_ot_documento_numero=0 then '' else dbo.f_horometroservicio([id_documento.ot]) end as horometroOT,cnt_contratoequipo_id_equipo,[cat_catalogo.tempario_catalogo.tempario] as tempario, [id_catalogo.tempario] as id_tempario,[id_documento.ot] as id_ot,(select ter_tercero_proveedor_tercero from view_cnt_configContrato where id_contratoEquipo = view_cnt_visitaFija.id_contratoEquipo and [id_catalogo.tempario]=view_cnt_visitaFija.[id_catalogo.tempario]) as ProveedorConfigContrato,(select ter_tercero_servicio_tercero from view_cnt_contrato where id = view_cnt_visitaFija.cnt_contratoEquipo_id_contrato) as ProveedorContrato"
     End Function
     Public Function f_dtt_enlazarGrilla() As DataTable
-        Dim p_str_filtro As String = f_str_filtro()
-        Dim p_str_campos As String = f_str_campos()
+        Dim str_filtro As String = f_str_filtro()
+        Dim str_campos As String = f_str_campos()
         lbl_vista.Text = ""
         If (bus_equipo.ValorSeleccionado > 0) Then
-            Dim p_dtt_cnt_contratoEquipo As DataTable = tablas.f_dtt_ejecutarcomando("select * from cnt_contratoEquipo where id_contrato=" & a_int_idRegistro & "and id_equipo=" & bus_equipo.ValorSeleccionado & " ")
+            Dim dtt_cnt_contratoEquipo As DataTable = tablas.f_dtt_ejecutarcomando("select * from cnt_contratoEquipo where id_contrato=" & a_int_idRegistro & "and id_equipo=" & bus_equipo.ValorSeleccionado & " ")
             ' Both branches return, so only the first contract-equipment row decides. With no rows
             ' the function returns Nothing and the grid binds empty.
-            For Each p_dtr_Fila As DataRow In p_dtt_cnt_contratoEquipo.Rows
-                If (p_dtt_cnt_contratoEquipo.Rows.Item(0).Item("active") = True) Then
+            For Each dtr_fila As DataRow In dtt_cnt_contratoEquipo.Rows
+                If (dtt_cnt_contratoEquipo.Rows.Item(0).Item("active") = True) Then
                     ' The filter always starts with "1=1", so it is never empty here and is always
                     ' appended.
-                    Dim p_dtt_cnt_visitaFija As DataTable = cnt_visitaFija.f_dttcnt_visitaFijas("cnt_contratoEquipo_id_contrato=" & a_int_idRegistro & IIf(p_str_filtro = "", "", " and " & p_str_filtro), "fecha_ff", p_str_campos, f_str_empresaActual("cnt_visitaFija"))
-                    p_dtt_cnt_visitaFija.Columns.Add("equ_equipo_equipo")
-                    p_dtt_cnt_visitaFija.Columns.Add("fechaCreacion")
-                    p_dtt_cnt_visitaFija.Columns.Add("id_equipo")
-                    For Each p_dtr_fila2 As DataRow In p_dtt_cnt_visitaFija.Rows
-                        Dim p_obj_equipo = New equ_equipo(p_dtr_fila2("cnt_contratoequipo_id_equipo"), f_int_usuarioActual())
-                        p_dtr_fila2("equ_equipo_equipo") = p_obj_equipo.a_str_equipo
-                        p_dtr_fila2("id_equipo") = p_obj_equipo.a_int_id
+                    Dim dtt_cnt_visitaFija As DataTable = cnt_visitaFija.f_dttcnt_visitaFijas("cnt_contratoEquipo_id_contrato=" & a_int_idRegistro & IIf(str_filtro = "", "", " and " & str_filtro), "fecha_ff", str_campos, f_str_empresaActual("cnt_visitaFija"))
+                    dtt_cnt_visitaFija.Columns.Add("equ_equipo_equipo")
+                    dtt_cnt_visitaFija.Columns.Add("fechaCreacion")
+                    dtt_cnt_visitaFija.Columns.Add("id_equipo")
+                    For Each dtr_fila2 As DataRow In dtt_cnt_visitaFija.Rows
+                        Dim obj_equipo = New equ_equipo(dtr_fila2("cnt_contratoequipo_id_equipo"), f_int_usuarioActual())
+                        dtr_fila2("equ_equipo_equipo") = obj_equipo.a_str_equipo
+                        dtr_fila2("id_equipo") = obj_equipo.a_int_id
                         ' fechaCreacion is filled only when one equipment is chosen. In the
                         ' unfiltered branch it stays empty.
-                        p_dtr_fila2("fechaCreacion") = p_dtt_cnt_contratoEquipo.Rows.Item(0)("fecha_ff")
+                        dtr_fila2("fechaCreacion") = dtt_cnt_contratoEquipo.Rows.Item(0)("fecha_ff")
                     Next
                     If a_int_idVisita = 0 Then
                         bti_editar.OnClientClick = ""
                         bti_eliminar.Enabled = False
                     End If
-                    Return p_dtt_cnt_visitaFija
+                    Return dtt_cnt_visitaFija
                 Else
-                    Dim p_dtt_cnt_visitaFija As DataTable = cnt_visitaFija.f_dttcnt_visitaFijas("cnt_contratoEquipo_id_contrato=" & a_int_idRegistro & IIf(p_str_filtro = "", "", " and " & p_str_filtro), "fecha_ff", p_str_campos, f_str_empresaActual("cnt_visitaFija"))
-                    p_dtt_cnt_visitaFija.Columns.Add("equ_equipo_equipo")
-                    p_dtt_cnt_visitaFija.Columns.Add("fechaCreacion")
-                    p_dtt_cnt_visitaFija.Columns.Add("id_equipo")
+                    Dim dtt_cnt_visitaFija As DataTable = cnt_visitaFija.f_dttcnt_visitaFijas("cnt_contratoEquipo_id_contrato=" & a_int_idRegistro & IIf(str_filtro = "", "", " and " & str_filtro), "fecha_ff", str_campos, f_str_empresaActual("cnt_visitaFija"))
+                    dtt_cnt_visitaFija.Columns.Add("equ_equipo_equipo")
+                    dtt_cnt_visitaFija.Columns.Add("fechaCreacion")
+                    dtt_cnt_visitaFija.Columns.Add("id_equipo")
                     ' The label tells the user the chosen equipment is no longer active on the
                     ' contract.
                     lbl_vista.Text = f_str_textoDesdeArchivoRecurso("res_etiquetas", "equipos_desafiliados")
-                    For Each p_dtr_fila2 As DataRow In p_dtt_cnt_visitaFija.Rows
-                        Dim p_obj_equipo = New equ_equipo(p_dtr_fila2("cnt_contratoequipo_id_equipo"), f_int_usuarioActual())
-                        p_dtr_fila2("equ_equipo_equipo") = p_obj_equipo.a_str_equipo
-                        p_dtr_fila2("fechaCreacion") = p_dtt_cnt_contratoEquipo.Rows.Item(0)("fecha_ff")
-                        p_dtr_fila2("id_equipo") = p_obj_equipo.a_int_id
+                    For Each dtr_fila2 As DataRow In dtt_cnt_visitaFija.Rows
+                        Dim obj_equipo = New equ_equipo(dtr_fila2("cnt_contratoequipo_id_equipo"), f_int_usuarioActual())
+                        dtr_fila2("equ_equipo_equipo") = obj_equipo.a_str_equipo
+                        dtr_fila2("fechaCreacion") = dtt_cnt_contratoEquipo.Rows.Item(0)("fecha_ff")
+                        dtr_fila2("id_equipo") = obj_equipo.a_int_id
                     Next
                     If a_int_idVisita = 0 Then
                         bti_editar.OnClientClick = ""
                         bti_eliminar.Enabled = False
                     End If
-                    Return p_dtt_cnt_visitaFija
+                    Return dtt_cnt_visitaFija
                 End If
             Next
 
         Else
-            Dim p_dtt_cnt_visitaFija As DataTable = cnt_visitaFija.f_dttcnt_visitaFijas("cnt_contratoEquipo_id_contrato=" & a_int_idRegistro & IIf(p_str_filtro = "", "", " and " & p_str_filtro), "fecha_ff", p_str_campos, f_str_empresaActual("cnt_visitaFija"))
-            p_dtt_cnt_visitaFija.Columns.Add("equ_equipo_equipo")
-            p_dtt_cnt_visitaFija.Columns.Add("id_equipo")
-            p_dtt_cnt_visitaFija.Columns.Add("fechaCreacion")
-            For Each p_dtr_fila2 As DataRow In p_dtt_cnt_visitaFija.Rows
-                Dim p_obj_equipo = New equ_equipo(p_dtr_fila2("cnt_contratoequipo_id_equipo"), f_int_usuarioActual())
-                p_dtr_fila2("equ_equipo_equipo") = p_obj_equipo.a_str_equipo
-                p_dtr_fila2("id_equipo") = p_obj_equipo.a_int_id
+            Dim dtt_cnt_visitaFija As DataTable = cnt_visitaFija.f_dttcnt_visitaFijas("cnt_contratoEquipo_id_contrato=" & a_int_idRegistro & IIf(str_filtro = "", "", " and " & str_filtro), "fecha_ff", str_campos, f_str_empresaActual("cnt_visitaFija"))
+            dtt_cnt_visitaFija.Columns.Add("equ_equipo_equipo")
+            dtt_cnt_visitaFija.Columns.Add("id_equipo")
+            dtt_cnt_visitaFija.Columns.Add("fechaCreacion")
+            For Each dtr_fila2 As DataRow In dtt_cnt_visitaFija.Rows
+                Dim obj_equipo = New equ_equipo(dtr_fila2("cnt_contratoequipo_id_equipo"), f_int_usuarioActual())
+                dtr_fila2("equ_equipo_equipo") = obj_equipo.a_str_equipo
+                dtr_fila2("id_equipo") = obj_equipo.a_int_id
             Next
             If a_int_idVisita = 0 Then
                 bti_editar.OnClientClick = ""
                 bti_eliminar.Enabled = False
             End If
-            Return p_dtt_cnt_visitaFija
+            Return dtt_cnt_visitaFija
 
         End If
         Return Nothing
@@ -267,11 +267,11 @@ Partial Class controles_cnt_inc_visitas
             ' A value of "0" means the visit has no work order, and the link is left without a
             ' target.
             If CType(e.Row.DataItem, DataRowView)("id_ot") <> "0" Then
-                Dim p_hpl_doc As HyperLink = e.Row.FindControl("lnk_doc")
+                Dim hpl_doc As HyperLink = e.Row.FindControl("lnk_doc")
                 ' This keeps a click on the work order link from also selecting the row.
-                p_hpl_doc.Attributes("onclick") = "event.stopPropagation();"
-                p_hpl_doc.Target = "_blank"
-                p_hpl_doc.NavigateUrl = "../../forms/doc/doc_documento_ot.aspx?id=" & CType(e.Row.DataItem, DataRowView)("id_ot")
+                hpl_doc.Attributes("onclick") = "event.stopPropagation();"
+                hpl_doc.Target = "_blank"
+                hpl_doc.NavigateUrl = "../../forms/doc/doc_documento_ot.aspx?id=" & CType(e.Row.DataItem, DataRowView)("id_ot")
             End If
             ' This runs for each data row. After a rebind, delete is re-enabled only as on
             ' selection: a manual visit without a work order, and the role's delete permission.
