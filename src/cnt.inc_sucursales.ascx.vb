@@ -56,14 +56,14 @@ Partial Class controles_cnt_inc_sucursales
     Private Sub s_guardar()
         Dim cnti As samm_datos.cnt_contrato_sucursal
         Dim idUsuario As Integer = f_int_usuarioActual()
-        Dim idc As Label
+        Dim lbl_id As Label
         Dim tbx As TextBox
         Dim l_str_error As String = ""
         For Each rw As GridViewRow In grd_sucursal.Rows
-            idc = rw.FindControl("lbl_id")
+            lbl_id = rw.FindControl("lbl_id")
             ' Each row reloads its record by the id held in lbl_id, so only the edited prices
             ' change.
-            cnti = New samm_datos.cnt_contrato_sucursal(idc.Text, idUsuario)
+            cnti = New samm_datos.cnt_contrato_sucursal(lbl_id.Text, idUsuario)
             tbx = rw.FindControl("txt_visita")
             ' The price text is assigned as typed, so it is read with the server's current
             ' culture.

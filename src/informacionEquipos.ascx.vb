@@ -74,7 +74,7 @@ Partial Class controles_cnt_inc_informacionEquipos
     ''' </summary>
     Private Sub s_cargarEquipos()
         Dim l_dtt_info As DataTable
-        Dim l_adj_contrato As New cnt_contratoDetalleVisita(a_int_idRegistro, web.f_int_usuarioActual())
+        Dim l_obj_detalleVisita As New cnt_contratoDetalleVisita(a_int_idRegistro, web.f_int_usuarioActual())
         Dim l_cat_catalogo_equipo As capadatos.samm_datos.cat_catalogo_equipo
 
         ' The registration id doubles as the contract visit id for the popup parameter and the
@@ -192,7 +192,7 @@ Partial Class controles_cnt_inc_informacionEquipos
 
             ' When the contract visit has a frequency, the average is neither required nor
             ' range-checked.
-            If l_adj_contrato.a_int_frecuencia > 0 Then
+            If l_obj_detalleVisita.a_int_frecuencia > 0 Then
                 l_rng_validator.Enabled = False
                 l_rfv_validator.Enabled = False
             End If
@@ -363,15 +363,15 @@ Partial Class controles_cnt_inc_informacionEquipos
     ''' Procedimiento de generación de visitas para que pueda ser llmado en conjunto con la programación
     ''' </summary>
     Private Sub s_generarVisitas()
-        Dim l_adj_contrato As cnt_contratoDetalleVisita
+        Dim l_obj_detalleVisita As cnt_contratoDetalleVisita
         Dim l_dtt_info As DataTable
         Dim l_dri_row As DataRow
-        Dim l_con_control As New Contrato
+        Dim l_obj_contrato As New Contrato
 
         Dim l_afi_afiliacion As New afiliacion(a_int_idRegistro)
         Dim l_str_msg As String = ""
 
-        l_adj_contrato = New cnt_contratoDetalleVisita(a_int_idRegistro, web.f_int_usuarioActual())
+        l_obj_detalleVisita = New cnt_contratoDetalleVisita(a_int_idRegistro, web.f_int_usuarioActual())
         l_dtt_info = New DataTable
         ' One row per grid row, in grid order, pairing the typed average with its equipment id. A
         ' hidden average counts as 0.
@@ -388,7 +388,7 @@ Partial Class controles_cnt_inc_informacionEquipos
         Next
 
         'Generación de visitas para el contrato
-        l_str_msg = l_con_control.f_str_generarVisitas(l_adj_contrato, l_afi_afiliacion.a_int_idTempario, l_dtt_info, f_dtt_tempariosXEquipo(), True, -1, Date.MinValue, web.f_str_empresaActual("cat_catalogo.tempario"), web.f_str_empresaActual("cnt_contrato"), web.f_str_licencia(True), False, web.f_int_usuarioActual, 0, False)
+        l_str_msg = l_obj_contrato.f_str_generarVisitas(l_obj_detalleVisita, l_afi_afiliacion.a_int_idTempario, l_dtt_info, f_dtt_tempariosXEquipo(), True, -1, Date.MinValue, web.f_str_empresaActual("cat_catalogo.tempario"), web.f_str_empresaActual("cnt_contrato"), web.f_str_licencia(True), False, web.f_int_usuarioActual, 0, False)
 
         ' An empty message means visits were generated. The affiliation is then finished and the
         ' browser window closed.
